@@ -1,0 +1,297 @@
+Imports System.Data.SqlClient
+Imports System.Web.UI
+Imports System.Web.UI.WebControls
+Imports C1.Web.Wijmo.Controls.C1GridView
+
+Partial Public Class ReportView
+    Inherits System.Web.UI.Page
+
+    Dim sDatumName As String
+    Dim sIdFieldName As String
+    Dim sAllowedFunction1 As String
+    Dim sTableDefine As String
+    Dim sUploadFunction As String
+    Dim sConnection As String
+    Dim bIsAdmin As Boolean
+    Dim bHasAllowedFunction1 As Boolean
+    Dim drRight() As DataRow
+    Dim drFieldauth() As DataRow
+
+#Region " Page_Load"
+
+    Protected Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs)
+
+        Try
+            If AppData.Connection Is Nothing Then
+                Dim connectionString As String = SingletonHolder05.kn(SingletonHolder04.ki(SingletonHolder03.kg(SingletonHolder03.Instance), StaticHolder.ev("hg{}"), SingletonHolder04.Instance), SingletonHolder05.FirstInstance)
+                AppData.CommandText = SingletonHolder05.kn(SingletonHolder04.ki(SingletonHolder03.kg(SingletonHolder03.Instance), StaticHolder.ev("jv{"), SingletonHolder04.Instance), SingletonHolder05.FirstInstance)
+                AppData.Connection = SingletonHolder06.kp(connectionString, SingletonHolder06.Instance)
+            End If
+
+            sDatumName = SingletonHolder08.ku(SingletonHolder07.kr(Request, SingletonHolder07.Instance), StaticHolder.ev("mv{"), SingletonHolder08.FirstInstance)
+            sAllowedFunction1 = SingletonHolder08.ku(SingletonHolder07.kr(Request, SingletonHolder07.Instance), StaticHolder.ev("kfoz"), SingletonHolder08.FirstInstance)
+            sTableDefine = SingletonHolder08.ku(SingletonHolder07.kr(Request, SingletonHolder07.Instance), StaticHolder.ev("rp{z"), SingletonHolder08.FirstInstance)
+            sIdFieldName = SingletonHolder08.ku(SingletonHolder07.kr(Request, SingletonHolder07.Instance), StaticHolder.ev("v{"), SingletonHolder08.FirstInstance)
+            el()
+
+        Catch ex As Exception
+            Dim message As String = SingletonHolder10.ky(SingletonHolder05.kn(ex, SingletonHolder05.SecondInstance), StaticHolder.ev(ChrW(24)), StaticHolder.ev(""), SingletonHolder10.Instance)
+            SingletonHolder12.lc(ClientScript, ClientScript.GetType(), StaticHolder.ev("RFL\MVOK" & ChrW(14)), StaticHolder.ev(ChrW(3) & "L\MVOK" & ChrW(1) & "t}zMMPMrLX" & ChrW(23) & ChrW(24)) & message & StaticHolder.ev(""), SingletonHolder12.Instance)
+        End Try
+    End Sub
+#End Region
+
+
+    Private Sub SaveButton_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles SaveButton.Click
+        Dim errString As String
+        errString = DbSave()
+    End Sub
+
+    Private Sub ClearTextBox()
+
+        Try
+            drRight = SingletonHolder33.nj(SingletonHolder29.na(SingletonHolder16.lk(AppData.CachedData, SingletonHolder16.Instance), StaticHolder.ev("lfl`ivzh`k~}szyvzs{"), SingletonHolder29.Instance), StaticHolder.ev("") & sDatumName & StaticHolder.ev(ChrW(24)), SingletonHolder33.Instance)
+
+            For i As Integer = 0 To drRight.Count - 1
+                Dim flagValue As Integer = CInt(SingletonHolder31.nf(drRight(i), StaticHolder.ev("k~}szkfoz"), SingletonHolder31.FirstInstance))
+                Dim typeCode As Integer = CInt(SingletonHolder31.nf(drRight(i), StaticHolder.ev("{~k~kfozv{"), SingletonHolder31.FirstInstance))
+                Dim controlName As String = SingletonHolder31.nf(drRight(i), StaticHolder.ev("yvzs{q~rz"), SingletonHolder31.FirstInstance).ToString()
+                Dim isReadOnly As Boolean = CBool(SingletonHolder31.nf(drRight(i), StaticHolder.ev("vlqpk|sz~m"), SingletonHolder31.FirstInstance))
+                Dim sizeValue As Integer = CInt(SingletonHolder31.nf(drRight(i), StaticHolder.ev("{vrv{"), SingletonHolder31.FirstInstance))
+
+                If flagValue = 1 Then
+                    If typeCode = 0 Or typeCode = 5 Then
+                        If sizeValue < 27 Then
+                            Dim editBox As TextBox = SingletonHolder40.oa(SingletonHolder40.Instance)
+                            editBox = CType(Me.FindControl(controlName), TextBox)
+                            If editBox IsNot Nothing AndAlso Not isReadOnly Then
+                                SingletonHolder28.my(editBox, StaticHolder.ev(""), SingletonHolder28.EighthInstance)
+                            End If
+                        Else
+                            Dim listControl As DropDownList = SingletonHolder48.ox(SingletonHolder48.Instance)
+                            listControl = CType(Me.FindControl(controlName), DropDownList)
+                            If listControl IsNot Nothing Then
+                                If Not isReadOnly Then
+                                    SingletonHolder45.oq(listControl, 0, SingletonHolder45.ThirdInstance)
+                                End If
+                            End If
+                        End If
+                    ElseIf typeCode = 1 Or typeCode = 2 Then
+                        Dim editBox As TextBox = SingletonHolder40.oa(SingletonHolder40.Instance)
+                        editBox = CType(Me.FindControl(controlName), TextBox)
+                        If editBox IsNot Nothing Then
+                            If Not isReadOnly Then
+                                SingletonHolder28.my(editBox, StaticHolder.ev(""), SingletonHolder28.EighthInstance)
+                            End If
+                        End If
+                    ElseIf typeCode = 3 Then
+                        Dim editBox As TextBox = SingletonHolder40.oa(SingletonHolder40.Instance)
+                        editBox = CType(Me.FindControl(controlName), TextBox)
+                        If editBox IsNot Nothing AndAlso Not isReadOnly Then
+                            SingletonHolder28.my(editBox, StaticHolder.ev(""), SingletonHolder28.EighthInstance)
+                        End If
+                    End If
+                End If
+            Next
+
+        Catch ex As Exception
+            Dim message As String = SingletonHolder10.ky(SingletonHolder05.kn(ex, SingletonHolder05.SecondInstance), StaticHolder.ev(ChrW(24)), StaticHolder.ev(""), SingletonHolder10.Instance)
+            SingletonHolder15.li(ResultPanel, Me.GetType(), StaticHolder.ev("RFL\MVOK" & ChrW(14)), StaticHolder.ev("t}zMMPMrLX" & ChrW(23) & ChrW(24)) & message & StaticHolder.ev(""), True, SingletonHolder15.Instance)
+        End Try
+
+    End Sub
+
+    Private Sub SearchDatum(ByVal channel As Integer, ByVal ikCode As String)
+        Try
+            If channel = 1 Then
+                drFieldauth = SingletonHolder33.nj(SingletonHolder29.na(SingletonHolder16.lk(AppData.CachedData, SingletonHolder16.Instance), StaticHolder.ev("lfl`ypmrjs~"), SingletonHolder29.Instance), StaticHolder.ev("mv{" & ChrW(2) & ChrW(24)) & sDatumName & StaticHolder.ev(""), SingletonHolder33.Instance)
+            ElseIf channel = 4 Then
+                drFieldauth = SingletonHolder33.nj(SingletonHolder29.na(SingletonHolder16.lk(AppData.CachedData, SingletonHolder16.Instance), StaticHolder.ev(""), SingletonHolder29.Instance), StaticHolder.ev("") & sDatumName & StaticHolder.ev("") & ikCode & StaticHolder.ev(ChrW(24)), SingletonHolder33.Instance)
+            End If
+
+            For i As Integer = 0 To drFieldauth.Count - 1
+                Dim sourceField As String = CStr(SingletonHolder31.nf(drFieldauth(i), StaticHolder.ev("ypmrjs~|pqkzqk"), SingletonHolder31.FirstInstance))
+                Dim sourceTable As String = CStr(SingletonHolder31.nf(drFieldauth(i), StaticHolder.ev(""), SingletonHolder31.FirstInstance))
+                Dim isGrid As Boolean = CBool(SingletonHolder31.nf(drFieldauth(i), StaticHolder.ev("vlyvss{zk~vs"), SingletonHolder31.FirstInstance))
+
+                AppData.ConnectionText = BuildSqlText(CStr(AppData.eh(sourceField) & StaticHolder.ev(ChrW(31)) & AppData.eh(sourceTable))) & StaticHolder.ev(ChrW(4))
+
+                If AppData.ConnectionText <> StaticHolder.ev("") Then
+                    If SingletonHolder19.lt(AppData.Connection, SingletonHolder19.Instance) = ConnectionState.Closed Then
+                        SingletonHolder20.ly(AppData.Connection, SingletonHolder20.FirstInstance)
+                    End If
+
+                    Dim adapter As SqlDataAdapter = SingletonHolder23.[me](SingletonHolder23.Instance)
+                    Dim resultSet As DataSet = SingletonHolder73.qw(SingletonHolder73.Instance)
+                    SingletonHolder25.mj(adapter, SingletonHolder24.mg(AppData.ConnectionText, AppData.Connection, SingletonHolder24.Instance), SingletonHolder25.FirstInstance)
+                    SingletonHolder26.ml(adapter, resultSet, SingletonHolder26.Instance)
+                    SingletonHolder20.ly(AppData.Connection, SingletonHolder20.ThirdInstance)
+
+                    Dim resultTable As DataTable = SingletonHolder27.mn(SingletonHolder16.lk(resultSet, SingletonHolder16.Instance), 0, SingletonHolder27.Instance)
+
+                    If isGrid Then
+                        Dim grid As C1GridView = CType(form1.FindControl(StaticHolder.ev("")), C1GridView)
+                        If grid IsNot Nothing Then
+                            drRight = SingletonHolder33.nj(SingletonHolder29.na(SingletonHolder16.lk(AppData.CachedData, SingletonHolder16.Instance), StaticHolder.ev("lfl`ivzh`k~}szyvzs{"), SingletonHolder29.Instance), StaticHolder.ev("") & sDatumName & StaticHolder.ev(ChrW(24)), SingletonHolder33.Instance)
+                            SingletonHolder59.pu(grid, resultTable, SingletonHolder59.Instance)
+                            SingletonHolder70.qq(Me.ViewState, StaticHolder.ev("{zk~vsl"), resultTable, SingletonHolder70.Instance)
+
+                            For j As Integer = 0 To drRight.Count - 1
+                                For k As Integer = 0 To SingletonHolder17.lp(SingletonHolder52.pf(resultTable, SingletonHolder52.Instance), SingletonHolder17.FirstInstance) - 1
+                                    Dim column As DataColumn
+                                    Dim columnText As String
+                                    Dim labelRow As DataRow
+                                    Dim arguments As Object()
+                                    Dim copyBack As Boolean()
+                                    Dim result As Object
+
+                                    column = SingletonHolder74.qy(SingletonHolder52.pf(resultTable, SingletonHolder52.Instance), k, SingletonHolder74.Instance)
+                                    columnText = SingletonHolder05.kn(SingletonHolder74.qy(SingletonHolder52.pf(resultTable, SingletonHolder52.Instance), k, SingletonHolder74.Instance), SingletonHolder05.FourthInstance)
+                                    labelRow = drRight(j)
+                                    arguments = New Object() {SingletonHolder31.nf(drRight(j), StaticHolder.ev("yvzs{q~rz"), SingletonHolder31.FirstInstance) & StaticHolder.ev("Gyq"), SingletonHolder31.nf(labelRow, StaticHolder.ev("yvzs{~sv~l"), SingletonHolder31.FirstInstance)}
+                                    copyBack = New Boolean() {False, True}
+                                    result = SingletonHolder84.rs(columnText, Nothing, StaticHolder.ev("mZOS^\Z"), arguments, Nothing, Nothing, copyBack, SingletonHolder84.Instance)
+                                    If copyBack(1) Then
+                                        SingletonHolder85.ru(labelRow, StaticHolder.ev("yvzs{~sv~l"), arguments(1), SingletonHolder85.Instance)
+                                    End If
+                                    SingletonHolder28.my(column, CStr(result), SingletonHolder28.FourthInstance)
+
+                                    column = SingletonHolder74.qy(SingletonHolder52.pf(resultTable, SingletonHolder52.Instance), k, SingletonHolder74.Instance)
+                                    columnText = SingletonHolder05.kn(SingletonHolder74.qy(SingletonHolder52.pf(resultTable, SingletonHolder52.Instance), k, SingletonHolder74.Instance), SingletonHolder05.FourthInstance)
+                                    labelRow = drRight(j)
+                                    arguments = New Object() {SingletonHolder31.nf(drRight(j), StaticHolder.ev("yvzs{q~rz"), SingletonHolder31.FirstInstance) & StaticHolder.ev("Gys"), SingletonHolder31.nf(labelRow, StaticHolder.ev("yvzs{~sv~l"), SingletonHolder31.FirstInstance)}
+                                    copyBack = New Boolean() {False, True}
+                                    result = SingletonHolder84.rs(columnText, Nothing, StaticHolder.ev("mZOS^\Z"), arguments, Nothing, Nothing, copyBack, SingletonHolder84.Instance)
+                                    If copyBack(1) Then
+                                        SingletonHolder85.ru(labelRow, StaticHolder.ev("yvzs{~sv~l"), arguments(1), SingletonHolder85.Instance)
+                                    End If
+                                    SingletonHolder28.my(column, CStr(result), SingletonHolder28.FourthInstance)
+                                Next
+                            Next
+
+                            SingletonHolder20.ly(grid, SingletonHolder20.FourthInstance)
+                        End If
+                    Else
+                        For k As Integer = 0 To SingletonHolder17.lp(SingletonHolder52.pf(resultTable, SingletonHolder52.Instance), SingletonHolder17.FirstInstance) - 1
+                            Dim columnName As String = SingletonHolder05.kn(SingletonHolder74.qy(SingletonHolder52.pf(resultTable, SingletonHolder52.Instance), k, SingletonHolder74.Instance), SingletonHolder05.FourthInstance)
+                            Dim nameParts As String() = SingletonHolder75.ra(columnName, New Char() {"x"c}, SingletonHolder75.Instance)
+                            Dim controlId As String = nameParts(0)
+                            Dim controlMode As String = nameParts(1)
+                            Dim target As Object = form1.FindControl(controlId)
+
+                            If SingletonHolder17.lp(SingletonHolder76.rc(resultTable, SingletonHolder76.Instance), SingletonHolder17.ThirdInstance) > 0 Then
+                                Dim fieldValue As Object = SingletonHolder31.nf(SingletonHolder77.re(SingletonHolder76.rc(resultTable, SingletonHolder76.Instance), 0, SingletonHolder77.Instance), columnName, SingletonHolder31.FirstInstance)
+
+                                If target IsNot Nothing Then
+                                    If controlMode = StaticHolder.ev("yq") Then
+                                        SingletonHolder47.ov(target, Nothing, StaticHolder.ev("kZGK"), New Object() {fieldValue}, Nothing, Nothing, SingletonHolder47.Instance)
+
+                                    ElseIf controlMode = StaticHolder.ev("ys") Then
+                                        SingletonHolder47.ov(target, Nothing, StaticHolder.ev("kZGK"), New Object() {fieldValue}, Nothing, Nothing, SingletonHolder47.Instance)
+                                        SingletonHolder47.ov(target, Nothing, StaticHolder.ev("}^\T|PSPM"), New Object() {SingletonHolder46.ot(SingletonHolder46.Instance)}, Nothing, Nothing, SingletonHolder47.Instance)
+                                        SingletonHolder47.ov(target, Nothing, StaticHolder.ev("zQ^]SZ["), New Object() {False}, Nothing, Nothing, SingletonHolder47.Instance)
+
+                                    ElseIf controlMode = StaticHolder.ev("~q") OrElse controlMode = StaticHolder.ev("~s") Then
+                                        If SingletonHolder19.lt(AppData.Connection, SingletonHolder19.Instance) = ConnectionState.Closed Then
+                                            SingletonHolder20.ly(AppData.Connection, SingletonHolder20.FirstInstance)
+                                        End If
+
+                                        Dim lookupSet As DataSet = SingletonHolder73.qw(SingletonHolder73.Instance)
+                                        AppData.ConnectionText = CStr(StaticHolder.ev("") & fieldValue)
+                                        SingletonHolder25.mj(adapter, SingletonHolder24.mg(AppData.ConnectionText, AppData.Connection, SingletonHolder24.Instance), SingletonHolder25.FirstInstance)
+                                        SingletonHolder26.ml(adapter, lookupSet, SingletonHolder26.Instance)
+                                        SingletonHolder20.ly(AppData.Connection, SingletonHolder20.ThirdInstance)
+
+                                        If SingletonHolder17.lp(SingletonHolder16.lk(lookupSet, SingletonHolder16.Instance), SingletonHolder17.FirstInstance) > 0 AndAlso SingletonHolder17.lp(SingletonHolder76.rc(SingletonHolder27.mn(SingletonHolder16.lk(lookupSet, SingletonHolder16.Instance), 0, SingletonHolder27.Instance), SingletonHolder76.Instance), SingletonHolder17.ThirdInstance) > 0 Then
+                                            SingletonHolder47.ov(target, Nothing, StaticHolder.ev("kZGK"), New Object() {SingletonHolder79.ri(SingletonHolder77.re(SingletonHolder76.rc(SingletonHolder27.mn(SingletonHolder16.lk(lookupSet, SingletonHolder16.Instance), 0, SingletonHolder27.Instance), SingletonHolder76.Instance), 0, SingletonHolder77.Instance), 1, SingletonHolder79.Instance)}, Nothing, Nothing, SingletonHolder47.Instance)
+                                        End If
+
+                                        If controlMode = StaticHolder.ev("~s") Then
+                                            SingletonHolder47.ov(target, Nothing, StaticHolder.ev("}^\T|PSPM"), New Object() {SingletonHolder46.ot(SingletonHolder46.Instance)}, Nothing, Nothing, SingletonHolder47.Instance)
+                                            SingletonHolder47.ov(target, Nothing, StaticHolder.ev("zQ^]SZ["), New Object() {False}, Nothing, Nothing, SingletonHolder47.Instance)
+                                        End If
+
+                                        lookupSet = Nothing
+
+                                    ElseIf controlMode = StaticHolder.ev("|q") OrElse controlMode = StaticHolder.ev("|s") Then
+                                        Dim controlIndex As Integer = SingletonHolder80.rk(SingletonHolder38.nv(ResultPanel, SingletonHolder38.Instance).Controls, CType(target, Control), SingletonHolder80.Instance)
+                                        SingletonHolder39.ny(SingletonHolder38.nv(ResultPanel, SingletonHolder38.Instance).Controls, CType(target, Control), SingletonHolder39.SecondInstance)
+
+                                        Dim listControl As DropDownList = SingletonHolder48.ox(SingletonHolder48.Instance)
+                                        listControl.ID = controlId
+
+                                        For r As Integer = 0 To SingletonHolder17.lp(SingletonHolder76.rc(resultTable, SingletonHolder76.Instance), SingletonHolder17.ThirdInstance) - 1
+                                            Dim item As ListItem = SingletonHolder81.rm(SingletonHolder81.Instance)
+                                            SingletonHolder28.my(item, CStr(SingletonHolder31.nf(SingletonHolder77.re(SingletonHolder76.rc(resultTable, SingletonHolder76.Instance), r, SingletonHolder77.Instance), columnName, SingletonHolder31.FirstInstance)), SingletonHolder28.NinthInstance)
+                                            SingletonHolder82.ro(SingletonHolder49.oz(listControl, SingletonHolder49.Instance), item, SingletonHolder82.Instance)
+                                        Next
+
+                                        SingletonHolder83.rq(SingletonHolder38.nv(ResultPanel, SingletonHolder38.Instance).Controls, controlIndex, listControl, SingletonHolder83.Instance)
+                                    End If
+                                End If
+                            End If
+                        Next
+                    End If
+                End If
+            Next
+
+        Catch ex As Exception
+            Dim message As String = CStr(AppData.ek(SingletonHolder05.kn(ex, SingletonHolder05.SecondInstance)))
+            SingletonHolder15.li(ResultPanel, Me.GetType(), StaticHolder.ev("RFL\MVOK" & ChrW(14)), StaticHolder.ev("t}zMMPMrLX" & ChrW(23) & ChrW(24)) & message & StaticHolder.ev(""), True, SingletonHolder15.Instance)
+        End Try
+
+    End Sub
+
+    Private Function BuildSqlText(ByVal sqlText As String) As String
+        Dim result As String = sqlText
+
+        drRight = SingletonHolder33.nj(SingletonHolder29.na(SingletonHolder16.lk(AppData.CachedData, SingletonHolder16.Instance), StaticHolder.ev("lfl`ivzh`k~}szyvzs{"), SingletonHolder29.Instance), StaticHolder.ev("") & sDatumName & StaticHolder.ev(ChrW(24)), SingletonHolder33.Instance)
+
+        For i As Integer = 0 To drRight.Count - 1
+            Dim fieldName As Object = SingletonHolder31.nf(drRight(i), StaticHolder.ev("yvzs{q~rz"), SingletonHolder31.FirstInstance)
+            Dim tableName As Object = SingletonHolder31.nf(drRight(i), StaticHolder.ev(""), SingletonHolder31.FirstInstance)
+            Dim flagValue As Object = SingletonHolder31.nf(drRight(i), StaticHolder.ev("k~}szkfoz"), SingletonHolder31.FirstInstance)
+            Dim typeCode As Object = SingletonHolder31.nf(drRight(i), StaticHolder.ev("{~k~kfozv{"), SingletonHolder31.FirstInstance)
+
+            result = CStr(SingletonHolder84.rs(result, Nothing, StaticHolder.ev("mZOS^\Z"), New Object() {StaticHolder.ev("") & fieldName & StaticHolder.ev("bG"), fieldName & StaticHolder.ev("G")}, Nothing, Nothing, Nothing, SingletonHolder84.Instance))
+            result = CStr(SingletonHolder84.rs(result, Nothing, StaticHolder.ev("mZOS^\Z"), New Object() {StaticHolder.ev("") & tableName & StaticHolder.ev("b" & ChrW(17) & "d") & fieldName & StaticHolder.ev("bG"), fieldName & StaticHolder.ev("G")}, Nothing, Nothing, Nothing, SingletonHolder84.Instance))
+            result = CStr(SingletonHolder84.rs(result, Nothing, StaticHolder.ev("mZOS^\Z"), New Object() {StaticHolder.ev("") & tableName & StaticHolder.ev(ChrW(17)) & fieldName & StaticHolder.ev("G"), fieldName & StaticHolder.ev("G")}, Nothing, Nothing, Nothing, SingletonHolder84.Instance))
+            result = CStr(SingletonHolder84.rs(result, Nothing, StaticHolder.ev("mZOS^\Z"), New Object() {StaticHolder.ev("") & tableName & StaticHolder.ev(ChrW(17)) & fieldName & StaticHolder.ev(""), StaticHolder.ev("") & fieldName & StaticHolder.ev("b")}, Nothing, Nothing, Nothing, SingletonHolder84.Instance))
+
+            If flagValue = 1 Then
+                Dim controlValue As String = CStr(SingletonHolder84.rs(form1.FindControl(CStr(fieldName)), Nothing, StaticHolder.ev("kZGK"), New Object() {}, Nothing, Nothing, Nothing, SingletonHolder84.Instance))
+
+                If typeCode = 1 OrElse typeCode = 2 Then
+                    If controlValue = StaticHolder.ev("") Then
+                        controlValue = CStr(0)
+                    End If
+                    result = SingletonHolder10.ky(result, CStr(StaticHolder.ev("") & tableName & StaticHolder.ev("b" & ChrW(17) & "d") & fieldName & StaticHolder.ev("b")), controlValue, SingletonHolder10.Instance)
+                    result = SingletonHolder10.ky(result, CStr(StaticHolder.ev("") & fieldName & StaticHolder.ev("b")), controlValue, SingletonHolder10.Instance)
+                Else
+                    result = SingletonHolder10.ky(result, CStr(StaticHolder.ev("") & tableName & StaticHolder.ev("b" & ChrW(17) & "d") & fieldName & StaticHolder.ev("b")), StaticHolder.ev(ChrW(24)) & controlValue & StaticHolder.ev(ChrW(24)), SingletonHolder10.Instance)
+                    result = SingletonHolder10.ky(result, CStr(StaticHolder.ev("") & fieldName & StaticHolder.ev("b")), StaticHolder.ev(ChrW(24)) & controlValue & StaticHolder.ev(ChrW(24)), SingletonHolder10.Instance)
+                End If
+
+                result = SingletonHolder10.ky(result, controlValue & StaticHolder.ev(ChrW(24) & ChrW(26)), StaticHolder.ev(ChrW(26)) & controlValue & StaticHolder.ev(ChrW(26)), SingletonHolder10.Instance)
+                result = SingletonHolder10.ky(result, StaticHolder.ev(ChrW(26) & ChrW(24)) & controlValue & StaticHolder.ev(ChrW(24)), StaticHolder.ev(ChrW(26)) & controlValue, SingletonHolder10.Instance)
+                result = SingletonHolder10.ky(result, StaticHolder.ev(ChrW(24)) & controlValue & StaticHolder.ev(ChrW(24) & ChrW(26)), controlValue & StaticHolder.ev(ChrW(26)), SingletonHolder10.Instance)
+                result = SingletonHolder10.ky(result, StaticHolder.ev(ChrW(24) & ChrW(26)) & controlValue & StaticHolder.ev(ChrW(24)), StaticHolder.ev(ChrW(26)) & controlValue, SingletonHolder10.Instance)
+                result = SingletonHolder10.ky(result, StaticHolder.ev("") & controlValue & StaticHolder.ev(""), StaticHolder.ev(ChrW(26) & ChrW(31)) & controlValue & StaticHolder.ev(ChrW(31) & ChrW(26)), SingletonHolder10.Instance)
+            End If
+        Next
+
+        Return result
+    End Function
+
+    Protected Sub OnGridPageIndexChanging(ByVal sender As Object, ByVal e As C1GridViewPageEventArgs)
+        Dim grid As C1GridView = CType(sender, C1GridView)
+        SingletonHolder45.oq(grid, SingletonHolder17.lp(e, SingletonHolder17.FourthInstance), SingletonHolder45.FourthInstance)
+        SingletonHolder59.pu(grid, SingletonHolder31.nf(Me.ViewState, StaticHolder.ev("{zk~vsl"), SingletonHolder31.SecondInstance), SingletonHolder59.Instance)
+        SingletonHolder20.ly(grid, SingletonHolder20.FourthInstance)
+    End Sub
+
+    Private Sub DynamicControl_Changed(ByVal sender As Object, ByVal e As System.EventArgs)
+        SearchDatum(4, CStr(SingletonHolder84.rs(sender, Nothing, StaticHolder.ev("v{"), New Object() {}, Nothing, Nothing, Nothing, SingletonHolder84.Instance)))
+    End Sub
+
+End Class
