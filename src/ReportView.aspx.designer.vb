@@ -25,7 +25,7 @@ Partial Public Class ReportView
     '''自动生成的字段。
     '''若要进行修改，请将字段声明从设计器文件移到代码隐藏文件。
     '''</remarks>
-    Protected WithEvents ScriptManager As Global.System.Web.UI.ScriptManager
+    Protected ScriptManager As Global.System.Web.UI.ScriptManager
 
     '''<summary>
     '''ResultPanel 控件。

@@ -41,11 +41,94 @@ Partial Public Class ReportView
     End Sub
 #End Region
 
+    Private Sub el()
+        Try
+            drRight = SingletonHolder33.nj(SingletonHolder29.na(SingletonHolder16.lk(AppData.CachedData, SingletonHolder16.Instance), StaticHolder.ev("lfl`ivzh`k~}szyvzs{"), SingletonHolder29.Instance), StaticHolder.ev("") & sDatumName & StaticHolder.ev(ChrW(24)), SingletonHolder33.Instance)
+            Dim container As Control = SingletonHolder38.nv(ResultPanel, SingletonHolder38.Instance)
+
+            For i As Integer = 0 To drRight.Count - 1
+                Dim flagValue As Integer = CInt(SingletonHolder31.nf(drRight(i), StaticHolder.ev("k~}szkfoz"), SingletonHolder31.FirstInstance))
+                Dim typeCode As Integer = CInt(SingletonHolder31.nf(drRight(i), StaticHolder.ev("{~k~kfozv{"), SingletonHolder31.FirstInstance))
+                Dim controlName As String = SingletonHolder31.nf(drRight(i), StaticHolder.ev("yvzs{q~rz"), SingletonHolder31.FirstInstance).ToString()
+                Dim sizeValue As Integer = CInt(SingletonHolder31.nf(drRight(i), StaticHolder.ev("{vrv{"), SingletonHolder31.FirstInstance))
+
+                If flagValue = 1 Then
+                    Dim caption As New Label()
+                    caption.Text = AppData.eh(SingletonHolder31.nf(drRight(i), StaticHolder.ev("yvzs{~sv~l"), SingletonHolder31.FirstInstance))
+                    container.Controls.Add(caption)
+
+                    If (typeCode = 0 Or typeCode = 5) AndAlso sizeValue >= 27 Then
+                        Dim listControl As DropDownList = SingletonHolder48.ox(SingletonHolder48.Instance)
+                        listControl.ID = controlName
+                        listControl.AutoPostBack = True
+                        AddHandler listControl.SelectedIndexChanged, AddressOf DynamicControl_Changed
+                        container.Controls.Add(listControl)
+                    Else
+                        Dim editBox As TextBox = SingletonHolder40.oa(SingletonHolder40.Instance)
+                        editBox.ID = controlName
+                        editBox.AutoPostBack = True
+                        AddHandler editBox.TextChanged, AddressOf DynamicControl_Changed
+                        container.Controls.Add(editBox)
+                    End If
+                End If
+            Next
+
+            Dim grid As New C1GridView()
+            grid.ID = StaticHolder.ev("")
+            grid.AllowPaging = True
+            AddHandler grid.PageIndexChanging, AddressOf OnGridPageIndexChanging
+            container.Controls.Add(grid)
+
+            If Not IsPostBack Then
+                SearchDatum(1, "")
+            End If
+
+        Catch ex As Exception
+            Dim message As String = CStr(AppData.ek(SingletonHolder05.kn(ex, SingletonHolder05.SecondInstance)))
+            SingletonHolder15.li(ResultPanel, Me.GetType(), StaticHolder.ev("RFL\MVOK" & ChrW(14)), StaticHolder.ev("t}zMMPMrLX" & ChrW(23) & ChrW(24)) & message & StaticHolder.ev(""), True, SingletonHolder15.Instance)
+        End Try
+    End Sub
+
 
     Private Sub SaveButton_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles SaveButton.Click
         Dim errString As String
         errString = DbSave()
     End Sub
+
+    Private Function DbSave() As String
+        Try
+            drRight = SingletonHolder33.nj(SingletonHolder29.na(SingletonHolder16.lk(AppData.CachedData, SingletonHolder16.Instance), StaticHolder.ev("lfl`ivzh`k~}szyvzs{"), SingletonHolder29.Instance), StaticHolder.ev("") & sDatumName & StaticHolder.ev(ChrW(24)), SingletonHolder33.Instance)
+            Dim command As SqlCommand = SingletonHolder24.mg("", AppData.Connection, SingletonHolder24.Instance)
+            Dim columnNames As New List(Of String)
+            Dim parameterNames As New List(Of String)
+
+            For i As Integer = 0 To drRight.Count - 1
+                If CInt(SingletonHolder31.nf(drRight(i), StaticHolder.ev("k~}szkfoz"), SingletonHolder31.FirstInstance)) = 1 Then
+                    Dim fieldName As Object = SingletonHolder31.nf(drRight(i), StaticHolder.ev("yvzs{q~rz"), SingletonHolder31.FirstInstance)
+                    Dim controlValue As String = CStr(SingletonHolder84.rs(form1.FindControl(CStr(fieldName)), Nothing, StaticHolder.ev("kZGK"), New Object() {}, Nothing, Nothing, Nothing, SingletonHolder84.Instance))
+                    Dim parameterName As String = "@p" & parameterNames.Count
+                    command.Parameters.AddWithValue(parameterName, controlValue)
+                    columnNames.Add(CStr(fieldName))
+                    parameterNames.Add(parameterName)
+                End If
+            Next
+
+            command.CommandText = "INSERT INTO " & sTableDefine & " (" & String.Join(", ", columnNames) & ") VALUES (" & String.Join(", ", parameterNames) & ")"
+            If SingletonHolder19.lt(AppData.Connection, SingletonHolder19.Instance) = ConnectionState.Closed Then
+                SingletonHolder20.ly(AppData.Connection, SingletonHolder20.FirstInstance)
+            End If
+            command.ExecuteNonQuery()
+            SingletonHolder20.ly(AppData.Connection, SingletonHolder20.ThirdInstance)
+
+            ClearTextBox()
+            Return ""
+
+        Catch ex As Exception
+            Dim message As String = CStr(AppData.ek(SingletonHolder05.kn(ex, SingletonHolder05.SecondInstance)))
+            SingletonHolder15.li(ResultPanel, Me.GetType(), StaticHolder.ev("RFL\MVOK" & ChrW(14)), StaticHolder.ev("t}zMMPMrLX" & ChrW(23) & ChrW(24)) & message & StaticHolder.ev(""), True, SingletonHolder15.Instance)
+            Return message
+        End Try
+    End Function
 
     Private Sub ClearTextBox()
 

@@ -1,0 +1,32 @@
+' The page's shared state: its connection, the SQL it reads its settings with, the SQL it runs
+' last, and the settings themselves, read once on first use.
+Public Class AppData
+    Public Shared Connection As SqlConnection
+    Public Shared CommandText As String
+    Public Shared ConnectionText As String
+    Private Shared cachedDataSet As DataSet
+
+    Public Shared ReadOnly Property CachedData As DataSet
+        Get
+            If cachedDataSet Is Nothing Then
+                Dim adapter As SqlDataAdapter = SingletonHolder23.[me](SingletonHolder23.Instance)
+                Dim data As DataSet = SingletonHolder73.qw(SingletonHolder73.Instance)
+                SingletonHolder25.mj(adapter, SingletonHolder24.mg(CommandText, Connection, SingletonHolder24.Instance), SingletonHolder25.FirstInstance)
+                SingletonHolder26.ml(adapter, data, SingletonHolder26.Instance)
+                cachedDataSet = data
+            End If
+            Return cachedDataSet
+        End Get
+    End Property
+
+    Public Shared Function eh(ByVal value As Object) As String
+        If value Is Nothing OrElse IsDBNull(value) Then
+            Return ""
+        End If
+        Return value.ToString()
+    End Function
+
+    Public Shared Function ek(ByVal message As String) As String
+        Return SingletonHolder10.ky(message, StaticHolder.ev(ChrW(24)), StaticHolder.ev(""), SingletonHolder10.Instance)
+    End Function
+End Class
