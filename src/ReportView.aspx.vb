@@ -16,6 +16,7 @@ Partial Public Class ReportView
     Dim bHasAllowedFunction1 As Boolean
     Dim drRight() As DataRow
     Dim drFieldauth() As DataRow
+    Dim sqlParameters As List(Of SqlParameter)
 
 #Region " Page_Load"
 
@@ -207,6 +208,7 @@ Partial Public Class ReportView
                     Dim adapter As SqlDataAdapter = SingletonHolder23.[me](SingletonHolder23.Instance)
                     Dim resultSet As DataSet = SingletonHolder73.qw(SingletonHolder73.Instance)
                     SingletonHolder25.mj(adapter, SingletonHolder24.mg(AppData.ConnectionText, AppData.Connection, SingletonHolder24.Instance), SingletonHolder25.FirstInstance)
+                    adapter.SelectCommand.Parameters.AddRange(sqlParameters.ToArray())
                     SingletonHolder26.ml(adapter, resultSet, SingletonHolder26.Instance)
                     SingletonHolder20.ly(AppData.Connection, SingletonHolder20.ThirdInstance)
 
@@ -327,6 +329,7 @@ Partial Public Class ReportView
 
     Private Function BuildSqlText(ByVal sqlText As String) As String
         Dim result As String = sqlText
+        sqlParameters = New List(Of SqlParameter)
 
         drRight = SingletonHolder33.nj(SingletonHolder29.na(SingletonHolder16.lk(AppData.CachedData, SingletonHolder16.Instance), StaticHolder.ev("lfl`ivzh`k~}szyvzs{"), SingletonHolder29.Instance), StaticHolder.ev("") & sDatumName & StaticHolder.ev(ChrW(24)), SingletonHolder33.Instance)
 
@@ -343,23 +346,28 @@ Partial Public Class ReportView
 
             If flagValue = 1 Then
                 Dim controlValue As String = CStr(SingletonHolder84.rs(form1.FindControl(CStr(fieldName)), Nothing, StaticHolder.ev("kZGK"), New Object() {}, Nothing, Nothing, Nothing, SingletonHolder84.Instance))
+                Dim parameterName As String = "@p" & sqlParameters.Count
 
                 If typeCode = 1 OrElse typeCode = 2 Then
                     If controlValue = StaticHolder.ev("") Then
                         controlValue = CStr(0)
                     End If
-                    result = SingletonHolder10.ky(result, CStr(StaticHolder.ev("") & tableName & StaticHolder.ev("b" & ChrW(17) & "d") & fieldName & StaticHolder.ev("b")), controlValue, SingletonHolder10.Instance)
-                    result = SingletonHolder10.ky(result, CStr(StaticHolder.ev("") & fieldName & StaticHolder.ev("b")), controlValue, SingletonHolder10.Instance)
+                    result = SingletonHolder10.ky(result, CStr(StaticHolder.ev("") & tableName & StaticHolder.ev("b" & ChrW(17) & "d") & fieldName & StaticHolder.ev("b")), parameterName, SingletonHolder10.Instance)
+                    result = SingletonHolder10.ky(result, CStr(StaticHolder.ev("") & fieldName & StaticHolder.ev("b")), parameterName, SingletonHolder10.Instance)
                 Else
-                    result = SingletonHolder10.ky(result, CStr(StaticHolder.ev("") & tableName & StaticHolder.ev("b" & ChrW(17) & "d") & fieldName & StaticHolder.ev("b")), StaticHolder.ev(ChrW(24)) & controlValue & StaticHolder.ev(ChrW(24)), SingletonHolder10.Instance)
-                    result = SingletonHolder10.ky(result, CStr(StaticHolder.ev("") & fieldName & StaticHolder.ev("b")), StaticHolder.ev(ChrW(24)) & controlValue & StaticHolder.ev(ChrW(24)), SingletonHolder10.Instance)
+                    result = SingletonHolder10.ky(result, CStr(StaticHolder.ev("") & tableName & StaticHolder.ev("b" & ChrW(17) & "d") & fieldName & StaticHolder.ev("b")), StaticHolder.ev(ChrW(24)) & parameterName & StaticHolder.ev(ChrW(24)), SingletonHolder10.Instance)
+                    result = SingletonHolder10.ky(result, CStr(StaticHolder.ev("") & fieldName & StaticHolder.ev("b")), StaticHolder.ev(ChrW(24)) & parameterName & StaticHolder.ev(ChrW(24)), SingletonHolder10.Instance)
                 End If
+                sqlParameters.Add(New SqlParameter(parameterName, controlValue))
 
-                result = SingletonHolder10.ky(result, controlValue & StaticHolder.ev(ChrW(24) & ChrW(26)), StaticHolder.ev(ChrW(26)) & controlValue & StaticHolder.ev(ChrW(26)), SingletonHolder10.Instance)
-                result = SingletonHolder10.ky(result, StaticHolder.ev(ChrW(26) & ChrW(24)) & controlValue & StaticHolder.ev(ChrW(24)), StaticHolder.ev(ChrW(26)) & controlValue, SingletonHolder10.Instance)
-                result = SingletonHolder10.ky(result, StaticHolder.ev(ChrW(24)) & controlValue & StaticHolder.ev(ChrW(24) & ChrW(26)), controlValue & StaticHolder.ev(ChrW(26)), SingletonHolder10.Instance)
-                result = SingletonHolder10.ky(result, StaticHolder.ev(ChrW(24) & ChrW(26)) & controlValue & StaticHolder.ev(ChrW(24)), StaticHolder.ev(ChrW(26)) & controlValue, SingletonHolder10.Instance)
-                result = SingletonHolder10.ky(result, StaticHolder.ev("") & controlValue & StaticHolder.ev(""), StaticHolder.ev(ChrW(26) & ChrW(31)) & controlValue & StaticHolder.ev(ChrW(31) & ChrW(26)), SingletonHolder10.Instance)
+                result = SingletonHolder10.ky(result, parameterName & StaticHolder.ev(ChrW(24) & ChrW(26)), StaticHolder.ev(ChrW(26)) & parameterName & StaticHolder.ev(ChrW(26)), SingletonHolder10.Instance)
+                result = SingletonHolder10.ky(result, StaticHolder.ev(ChrW(26) & ChrW(24)) & parameterName & StaticHolder.ev(ChrW(24)), StaticHolder.ev(ChrW(26)) & parameterName, SingletonHolder10.Instance)
+                result = SingletonHolder10.ky(result, StaticHolder.ev(ChrW(24)) & parameterName & StaticHolder.ev(ChrW(24) & ChrW(26)), parameterName & StaticHolder.ev(ChrW(26)), SingletonHolder10.Instance)
+                result = SingletonHolder10.ky(result, StaticHolder.ev(ChrW(24) & ChrW(26)) & parameterName & StaticHolder.ev(ChrW(24)), StaticHolder.ev(ChrW(26)) & parameterName, SingletonHolder10.Instance)
+                result = SingletonHolder10.ky(result, StaticHolder.ev("") & parameterName & StaticHolder.ev(""), StaticHolder.ev(ChrW(26) & ChrW(31)) & parameterName & StaticHolder.ev(ChrW(31) & ChrW(26)), SingletonHolder10.Instance)
+                If Not (typeCode = 1 OrElse typeCode = 2) Then
+                    result = SingletonHolder10.ky(result, parameterName, StaticHolder.ev(ChrW(24)) & "+" & parameterName & "+" & StaticHolder.ev(ChrW(24)), SingletonHolder10.Instance)
+                End If
             End If
         Next
 
