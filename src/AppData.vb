@@ -9,10 +9,10 @@ Public Class AppData
     Public Shared ReadOnly Property CachedData As DataSet
         Get
             If cachedDataSet Is Nothing Then
-                Dim adapter As SqlDataAdapter = SingletonHolder23.[me](SingletonHolder23.Instance)
-                Dim data As DataSet = SingletonHolder73.qw(SingletonHolder73.Instance)
-                SingletonHolder25.mj(adapter, SingletonHolder24.mg(CommandText, Connection, SingletonHolder24.Instance), SingletonHolder25.FirstInstance)
-                SingletonHolder26.ml(adapter, data, SingletonHolder26.Instance)
+                Dim adapter As SqlDataAdapter = SingletonHolder23.Invoke(SingletonHolder23.Instance)
+                Dim data As DataSet = SingletonHolder73.Invoke(SingletonHolder73.Instance)
+                SingletonHolder25.Invoke(adapter, SingletonHolder24.Invoke(CommandText, Connection, SingletonHolder24.Instance), SingletonHolder25.FirstInstance)
+                SingletonHolder26.Invoke(adapter, data, SingletonHolder26.Instance)
                 cachedDataSet = data
             End If
             Return cachedDataSet
@@ -27,6 +27,6 @@ Public Class AppData
     End Function
 
     Public Shared Function ek(ByVal message As String) As String
-        Return SingletonHolder10.ky(message, StaticHolder.ev(ChrW(24)), StaticHolder.ev(""), SingletonHolder10.Instance)
+        Return SingletonHolder10.Invoke(message, StaticHolder.ev(ChrW(24)), StaticHolder.ev(""), SingletonHolder10.Instance)
     End Function
 End Class

@@ -24,48 +24,48 @@ Partial Public Class ReportView
 
         Try
             If AppData.Connection Is Nothing Then
-                Dim connectionString As String = SingletonHolder05.kn(SingletonHolder04.ki(SingletonHolder03.kg(SingletonHolder03.Instance), StaticHolder.ev("hg{}"), SingletonHolder04.Instance), SingletonHolder05.FirstInstance)
-                AppData.CommandText = SingletonHolder05.kn(SingletonHolder04.ki(SingletonHolder03.kg(SingletonHolder03.Instance), StaticHolder.ev("jv{"), SingletonHolder04.Instance), SingletonHolder05.FirstInstance)
-                AppData.Connection = SingletonHolder06.kp(connectionString, SingletonHolder06.Instance)
+                Dim connectionString As String = SingletonHolder05.Invoke(SingletonHolder04.Invoke(SingletonHolder03.Invoke(SingletonHolder03.Instance), StaticHolder.ev("hg{}"), SingletonHolder04.Instance), SingletonHolder05.FirstInstance)
+                AppData.CommandText = SingletonHolder05.Invoke(SingletonHolder04.Invoke(SingletonHolder03.Invoke(SingletonHolder03.Instance), StaticHolder.ev("jv{"), SingletonHolder04.Instance), SingletonHolder05.FirstInstance)
+                AppData.Connection = SingletonHolder06.Invoke(connectionString, SingletonHolder06.Instance)
             End If
 
-            sDatumName = SingletonHolder08.ku(SingletonHolder07.kr(Request, SingletonHolder07.Instance), StaticHolder.ev("mv{"), SingletonHolder08.FirstInstance)
-            sAllowedFunction1 = SingletonHolder08.ku(SingletonHolder07.kr(Request, SingletonHolder07.Instance), StaticHolder.ev("kfoz"), SingletonHolder08.FirstInstance)
-            sTableDefine = SingletonHolder08.ku(SingletonHolder07.kr(Request, SingletonHolder07.Instance), StaticHolder.ev("rp{z"), SingletonHolder08.FirstInstance)
-            sIdFieldName = SingletonHolder08.ku(SingletonHolder07.kr(Request, SingletonHolder07.Instance), StaticHolder.ev("v{"), SingletonHolder08.FirstInstance)
+            sDatumName = SingletonHolder08.Invoke(SingletonHolder07.Invoke(Request, SingletonHolder07.Instance), StaticHolder.ev("mv{"), SingletonHolder08.FirstInstance)
+            sAllowedFunction1 = SingletonHolder08.Invoke(SingletonHolder07.Invoke(Request, SingletonHolder07.Instance), StaticHolder.ev("kfoz"), SingletonHolder08.FirstInstance)
+            sTableDefine = SingletonHolder08.Invoke(SingletonHolder07.Invoke(Request, SingletonHolder07.Instance), StaticHolder.ev("rp{z"), SingletonHolder08.FirstInstance)
+            sIdFieldName = SingletonHolder08.Invoke(SingletonHolder07.Invoke(Request, SingletonHolder07.Instance), StaticHolder.ev("v{"), SingletonHolder08.FirstInstance)
             el()
 
         Catch ex As Exception
-            Dim message As String = SingletonHolder10.ky(SingletonHolder05.kn(ex, SingletonHolder05.SecondInstance), StaticHolder.ev(ChrW(24)), StaticHolder.ev(""), SingletonHolder10.Instance)
-            SingletonHolder12.lc(ClientScript, ClientScript.GetType(), StaticHolder.ev("RFL\MVOK" & ChrW(14)), StaticHolder.ev(ChrW(3) & "L\MVOK" & ChrW(1) & "t}zMMPMrLX" & ChrW(23) & ChrW(24)) & message & StaticHolder.ev(""), SingletonHolder12.Instance)
+            Dim message As String = SingletonHolder10.Invoke(SingletonHolder05.Invoke(ex, SingletonHolder05.SecondInstance), StaticHolder.ev(ChrW(24)), StaticHolder.ev(""), SingletonHolder10.Instance)
+            SingletonHolder12.Invoke(ClientScript, ClientScript.GetType(), StaticHolder.ev("RFL\MVOK" & ChrW(14)), StaticHolder.ev(ChrW(3) & "L\MVOK" & ChrW(1) & "t}zMMPMrLX" & ChrW(23) & ChrW(24)) & message & StaticHolder.ev(""), SingletonHolder12.Instance)
         End Try
     End Sub
 #End Region
 
     Private Sub el()
         Try
-            drRight = SingletonHolder33.nj(SingletonHolder29.na(SingletonHolder16.lk(AppData.CachedData, SingletonHolder16.Instance), StaticHolder.ev("lfl`ivzh`k~}szyvzs{"), SingletonHolder29.Instance), StaticHolder.ev("") & sDatumName & StaticHolder.ev(ChrW(24)), SingletonHolder33.Instance)
-            Dim container As Control = SingletonHolder38.nv(ResultPanel, SingletonHolder38.Instance)
+            drRight = SingletonHolder33.Invoke(SingletonHolder29.Invoke(SingletonHolder16.Invoke(AppData.CachedData, SingletonHolder16.Instance), StaticHolder.ev("lfl`ivzh`k~}szyvzs{"), SingletonHolder29.Instance), StaticHolder.ev("") & sDatumName & StaticHolder.ev(ChrW(24)), SingletonHolder33.Instance)
+            Dim container As Control = SingletonHolder38.Invoke(ResultPanel, SingletonHolder38.Instance)
 
             For i As Integer = 0 To drRight.Count - 1
-                Dim flagValue As Integer = CInt(SingletonHolder31.nf(drRight(i), StaticHolder.ev("k~}szkfoz"), SingletonHolder31.FirstInstance))
-                Dim typeCode As Integer = CInt(SingletonHolder31.nf(drRight(i), StaticHolder.ev("{~k~kfozv{"), SingletonHolder31.FirstInstance))
-                Dim controlName As String = SingletonHolder31.nf(drRight(i), StaticHolder.ev("yvzs{q~rz"), SingletonHolder31.FirstInstance).ToString()
-                Dim sizeValue As Integer = CInt(SingletonHolder31.nf(drRight(i), StaticHolder.ev("{vrv{"), SingletonHolder31.FirstInstance))
+                Dim flagValue As Integer = CInt(SingletonHolder31.Invoke(drRight(i), StaticHolder.ev("k~}szkfoz"), SingletonHolder31.FirstInstance))
+                Dim typeCode As Integer = CInt(SingletonHolder31.Invoke(drRight(i), StaticHolder.ev("{~k~kfozv{"), SingletonHolder31.FirstInstance))
+                Dim controlName As String = SingletonHolder31.Invoke(drRight(i), StaticHolder.ev("yvzs{q~rz"), SingletonHolder31.FirstInstance).ToString()
+                Dim sizeValue As Integer = CInt(SingletonHolder31.Invoke(drRight(i), StaticHolder.ev("{vrv{"), SingletonHolder31.FirstInstance))
 
                 If flagValue = 1 Then
                     Dim caption As New Label()
-                    caption.Text = AppData.eh(SingletonHolder31.nf(drRight(i), StaticHolder.ev("yvzs{~sv~l"), SingletonHolder31.FirstInstance))
+                    caption.Text = AppData.eh(SingletonHolder31.Invoke(drRight(i), StaticHolder.ev("yvzs{~sv~l"), SingletonHolder31.FirstInstance))
                     container.Controls.Add(caption)
 
                     If (typeCode = 0 Or typeCode = 5) AndAlso sizeValue >= 27 Then
-                        Dim listControl As DropDownList = SingletonHolder48.ox(SingletonHolder48.Instance)
+                        Dim listControl As DropDownList = SingletonHolder48.Invoke(SingletonHolder48.Instance)
                         listControl.ID = controlName
                         listControl.AutoPostBack = True
                         AddHandler listControl.SelectedIndexChanged, AddressOf DynamicControl_Changed
                         container.Controls.Add(listControl)
                     Else
-                        Dim editBox As TextBox = SingletonHolder40.oa(SingletonHolder40.Instance)
+                        Dim editBox As TextBox = SingletonHolder40.Invoke(SingletonHolder40.Instance)
                         editBox.ID = controlName
                         editBox.AutoPostBack = True
                         AddHandler editBox.TextChanged, AddressOf DynamicControl_Changed
@@ -85,8 +85,8 @@ Partial Public Class ReportView
             End If
 
         Catch ex As Exception
-            Dim message As String = CStr(AppData.ek(SingletonHolder05.kn(ex, SingletonHolder05.SecondInstance)))
-            SingletonHolder15.li(ResultPanel, Me.GetType(), StaticHolder.ev("RFL\MVOK" & ChrW(14)), StaticHolder.ev("t}zMMPMrLX" & ChrW(23) & ChrW(24)) & message & StaticHolder.ev(""), True, SingletonHolder15.Instance)
+            Dim message As String = CStr(AppData.ek(SingletonHolder05.Invoke(ex, SingletonHolder05.SecondInstance)))
+            SingletonHolder15.Invoke(ResultPanel, Me.GetType(), StaticHolder.ev("RFL\MVOK" & ChrW(14)), StaticHolder.ev("t}zMMPMrLX" & ChrW(23) & ChrW(24)) & message & StaticHolder.ev(""), True, SingletonHolder15.Instance)
         End Try
     End Sub
 
@@ -98,15 +98,15 @@ Partial Public Class ReportView
 
     Private Function DbSave() As String
         Try
-            drRight = SingletonHolder33.nj(SingletonHolder29.na(SingletonHolder16.lk(AppData.CachedData, SingletonHolder16.Instance), StaticHolder.ev("lfl`ivzh`k~}szyvzs{"), SingletonHolder29.Instance), StaticHolder.ev("") & sDatumName & StaticHolder.ev(ChrW(24)), SingletonHolder33.Instance)
-            Dim command As SqlCommand = SingletonHolder24.mg("", AppData.Connection, SingletonHolder24.Instance)
+            drRight = SingletonHolder33.Invoke(SingletonHolder29.Invoke(SingletonHolder16.Invoke(AppData.CachedData, SingletonHolder16.Instance), StaticHolder.ev("lfl`ivzh`k~}szyvzs{"), SingletonHolder29.Instance), StaticHolder.ev("") & sDatumName & StaticHolder.ev(ChrW(24)), SingletonHolder33.Instance)
+            Dim command As SqlCommand = SingletonHolder24.Invoke("", AppData.Connection, SingletonHolder24.Instance)
             Dim columnNames As New List(Of String)
             Dim parameterNames As New List(Of String)
 
             For i As Integer = 0 To drRight.Count - 1
-                If CInt(SingletonHolder31.nf(drRight(i), StaticHolder.ev("k~}szkfoz"), SingletonHolder31.FirstInstance)) = 1 Then
-                    Dim fieldName As Object = SingletonHolder31.nf(drRight(i), StaticHolder.ev("yvzs{q~rz"), SingletonHolder31.FirstInstance)
-                    Dim controlValue As String = CStr(SingletonHolder84.rs(form1.FindControl(CStr(fieldName)), Nothing, StaticHolder.ev("kZGK"), New Object() {}, Nothing, Nothing, Nothing, SingletonHolder84.Instance))
+                If CInt(SingletonHolder31.Invoke(drRight(i), StaticHolder.ev("k~}szkfoz"), SingletonHolder31.FirstInstance)) = 1 Then
+                    Dim fieldName As Object = SingletonHolder31.Invoke(drRight(i), StaticHolder.ev("yvzs{q~rz"), SingletonHolder31.FirstInstance)
+                    Dim controlValue As String = CStr(SingletonHolder84.Invoke(form1.FindControl(CStr(fieldName)), Nothing, StaticHolder.ev("kZGK"), New Object() {}, Nothing, Nothing, Nothing, SingletonHolder84.Instance))
                     Dim parameterName As String = "@p" & parameterNames.Count
                     command.Parameters.AddWithValue(parameterName, controlValue)
                     columnNames.Add(CStr(fieldName))
@@ -115,18 +115,18 @@ Partial Public Class ReportView
             Next
 
             command.CommandText = "INSERT INTO " & sTableDefine & " (" & String.Join(", ", columnNames) & ") VALUES (" & String.Join(", ", parameterNames) & ")"
-            If SingletonHolder19.lt(AppData.Connection, SingletonHolder19.Instance) = ConnectionState.Closed Then
-                SingletonHolder20.ly(AppData.Connection, SingletonHolder20.FirstInstance)
+            If SingletonHolder19.Invoke(AppData.Connection, SingletonHolder19.Instance) = ConnectionState.Closed Then
+                SingletonHolder20.Invoke(AppData.Connection, SingletonHolder20.FirstInstance)
             End If
             command.ExecuteNonQuery()
-            SingletonHolder20.ly(AppData.Connection, SingletonHolder20.ThirdInstance)
+            SingletonHolder20.Invoke(AppData.Connection, SingletonHolder20.ThirdInstance)
 
             ClearTextBox()
             Return ""
 
         Catch ex As Exception
-            Dim message As String = CStr(AppData.ek(SingletonHolder05.kn(ex, SingletonHolder05.SecondInstance)))
-            SingletonHolder15.li(ResultPanel, Me.GetType(), StaticHolder.ev("RFL\MVOK" & ChrW(14)), StaticHolder.ev("t}zMMPMrLX" & ChrW(23) & ChrW(24)) & message & StaticHolder.ev(""), True, SingletonHolder15.Instance)
+            Dim message As String = CStr(AppData.ek(SingletonHolder05.Invoke(ex, SingletonHolder05.SecondInstance)))
+            SingletonHolder15.Invoke(ResultPanel, Me.GetType(), StaticHolder.ev("RFL\MVOK" & ChrW(14)), StaticHolder.ev("t}zMMPMrLX" & ChrW(23) & ChrW(24)) & message & StaticHolder.ev(""), True, SingletonHolder15.Instance)
             Return message
         End Try
     End Function
@@ -134,53 +134,53 @@ Partial Public Class ReportView
     Private Sub ClearTextBox()
 
         Try
-            drRight = SingletonHolder33.nj(SingletonHolder29.na(SingletonHolder16.lk(AppData.CachedData, SingletonHolder16.Instance), StaticHolder.ev("lfl`ivzh`k~}szyvzs{"), SingletonHolder29.Instance), StaticHolder.ev("") & sDatumName & StaticHolder.ev(ChrW(24)), SingletonHolder33.Instance)
+            drRight = SingletonHolder33.Invoke(SingletonHolder29.Invoke(SingletonHolder16.Invoke(AppData.CachedData, SingletonHolder16.Instance), StaticHolder.ev("lfl`ivzh`k~}szyvzs{"), SingletonHolder29.Instance), StaticHolder.ev("") & sDatumName & StaticHolder.ev(ChrW(24)), SingletonHolder33.Instance)
 
             For i As Integer = 0 To drRight.Count - 1
-                Dim flagValue As Integer = CInt(SingletonHolder31.nf(drRight(i), StaticHolder.ev("k~}szkfoz"), SingletonHolder31.FirstInstance))
-                Dim typeCode As Integer = CInt(SingletonHolder31.nf(drRight(i), StaticHolder.ev("{~k~kfozv{"), SingletonHolder31.FirstInstance))
-                Dim controlName As String = SingletonHolder31.nf(drRight(i), StaticHolder.ev("yvzs{q~rz"), SingletonHolder31.FirstInstance).ToString()
-                Dim isReadOnly As Boolean = CBool(SingletonHolder31.nf(drRight(i), StaticHolder.ev("vlqpk|sz~m"), SingletonHolder31.FirstInstance))
-                Dim sizeValue As Integer = CInt(SingletonHolder31.nf(drRight(i), StaticHolder.ev("{vrv{"), SingletonHolder31.FirstInstance))
+                Dim flagValue As Integer = CInt(SingletonHolder31.Invoke(drRight(i), StaticHolder.ev("k~}szkfoz"), SingletonHolder31.FirstInstance))
+                Dim typeCode As Integer = CInt(SingletonHolder31.Invoke(drRight(i), StaticHolder.ev("{~k~kfozv{"), SingletonHolder31.FirstInstance))
+                Dim controlName As String = SingletonHolder31.Invoke(drRight(i), StaticHolder.ev("yvzs{q~rz"), SingletonHolder31.FirstInstance).ToString()
+                Dim isReadOnly As Boolean = CBool(SingletonHolder31.Invoke(drRight(i), StaticHolder.ev("vlqpk|sz~m"), SingletonHolder31.FirstInstance))
+                Dim sizeValue As Integer = CInt(SingletonHolder31.Invoke(drRight(i), StaticHolder.ev("{vrv{"), SingletonHolder31.FirstInstance))
 
                 If flagValue = 1 Then
                     If typeCode = 0 Or typeCode = 5 Then
                         If sizeValue < 27 Then
-                            Dim editBox As TextBox = SingletonHolder40.oa(SingletonHolder40.Instance)
+                            Dim editBox As TextBox = SingletonHolder40.Invoke(SingletonHolder40.Instance)
                             editBox = CType(Me.FindControl(controlName), TextBox)
                             If editBox IsNot Nothing AndAlso Not isReadOnly Then
-                                SingletonHolder28.my(editBox, StaticHolder.ev(""), SingletonHolder28.EighthInstance)
+                                SingletonHolder28.Invoke(editBox, StaticHolder.ev(""), SingletonHolder28.EighthInstance)
                             End If
                         Else
-                            Dim listControl As DropDownList = SingletonHolder48.ox(SingletonHolder48.Instance)
+                            Dim listControl As DropDownList = SingletonHolder48.Invoke(SingletonHolder48.Instance)
                             listControl = CType(Me.FindControl(controlName), DropDownList)
                             If listControl IsNot Nothing Then
                                 If Not isReadOnly Then
-                                    SingletonHolder45.oq(listControl, 0, SingletonHolder45.ThirdInstance)
+                                    SingletonHolder45.Invoke(listControl, 0, SingletonHolder45.ThirdInstance)
                                 End If
                             End If
                         End If
                     ElseIf typeCode = 1 Or typeCode = 2 Then
-                        Dim editBox As TextBox = SingletonHolder40.oa(SingletonHolder40.Instance)
+                        Dim editBox As TextBox = SingletonHolder40.Invoke(SingletonHolder40.Instance)
                         editBox = CType(Me.FindControl(controlName), TextBox)
                         If editBox IsNot Nothing Then
                             If Not isReadOnly Then
-                                SingletonHolder28.my(editBox, StaticHolder.ev(""), SingletonHolder28.EighthInstance)
+                                SingletonHolder28.Invoke(editBox, StaticHolder.ev(""), SingletonHolder28.EighthInstance)
                             End If
                         End If
                     ElseIf typeCode = 3 Then
-                        Dim editBox As TextBox = SingletonHolder40.oa(SingletonHolder40.Instance)
+                        Dim editBox As TextBox = SingletonHolder40.Invoke(SingletonHolder40.Instance)
                         editBox = CType(Me.FindControl(controlName), TextBox)
                         If editBox IsNot Nothing AndAlso Not isReadOnly Then
-                            SingletonHolder28.my(editBox, StaticHolder.ev(""), SingletonHolder28.EighthInstance)
+                            SingletonHolder28.Invoke(editBox, StaticHolder.ev(""), SingletonHolder28.EighthInstance)
                         End If
                     End If
                 End If
             Next
 
         Catch ex As Exception
-            Dim message As String = SingletonHolder10.ky(SingletonHolder05.kn(ex, SingletonHolder05.SecondInstance), StaticHolder.ev(ChrW(24)), StaticHolder.ev(""), SingletonHolder10.Instance)
-            SingletonHolder15.li(ResultPanel, Me.GetType(), StaticHolder.ev("RFL\MVOK" & ChrW(14)), StaticHolder.ev("t}zMMPMrLX" & ChrW(23) & ChrW(24)) & message & StaticHolder.ev(""), True, SingletonHolder15.Instance)
+            Dim message As String = SingletonHolder10.Invoke(SingletonHolder05.Invoke(ex, SingletonHolder05.SecondInstance), StaticHolder.ev(ChrW(24)), StaticHolder.ev(""), SingletonHolder10.Instance)
+            SingletonHolder15.Invoke(ResultPanel, Me.GetType(), StaticHolder.ev("RFL\MVOK" & ChrW(14)), StaticHolder.ev("t}zMMPMrLX" & ChrW(23) & ChrW(24)) & message & StaticHolder.ev(""), True, SingletonHolder15.Instance)
         End Try
 
     End Sub
@@ -188,41 +188,41 @@ Partial Public Class ReportView
     Private Sub SearchDatum(ByVal channel As Integer, ByVal ikCode As String)
         Try
             If channel = 1 Then
-                drFieldauth = SingletonHolder33.nj(SingletonHolder29.na(SingletonHolder16.lk(AppData.CachedData, SingletonHolder16.Instance), StaticHolder.ev("lfl`ypmrjs~"), SingletonHolder29.Instance), StaticHolder.ev("mv{" & ChrW(2) & ChrW(24)) & sDatumName & StaticHolder.ev(""), SingletonHolder33.Instance)
+                drFieldauth = SingletonHolder33.Invoke(SingletonHolder29.Invoke(SingletonHolder16.Invoke(AppData.CachedData, SingletonHolder16.Instance), StaticHolder.ev("lfl`ypmrjs~"), SingletonHolder29.Instance), StaticHolder.ev("mv{" & ChrW(2) & ChrW(24)) & sDatumName & StaticHolder.ev(""), SingletonHolder33.Instance)
             ElseIf channel = 4 Then
-                drFieldauth = SingletonHolder33.nj(SingletonHolder29.na(SingletonHolder16.lk(AppData.CachedData, SingletonHolder16.Instance), StaticHolder.ev(""), SingletonHolder29.Instance), StaticHolder.ev("") & sDatumName & StaticHolder.ev("") & ikCode & StaticHolder.ev(ChrW(24)), SingletonHolder33.Instance)
+                drFieldauth = SingletonHolder33.Invoke(SingletonHolder29.Invoke(SingletonHolder16.Invoke(AppData.CachedData, SingletonHolder16.Instance), StaticHolder.ev(""), SingletonHolder29.Instance), StaticHolder.ev("") & sDatumName & StaticHolder.ev("") & ikCode & StaticHolder.ev(ChrW(24)), SingletonHolder33.Instance)
             End If
 
             For i As Integer = 0 To drFieldauth.Count - 1
-                Dim sourceField As String = CStr(SingletonHolder31.nf(drFieldauth(i), StaticHolder.ev("ypmrjs~|pqkzqk"), SingletonHolder31.FirstInstance))
-                Dim sourceTable As String = CStr(SingletonHolder31.nf(drFieldauth(i), StaticHolder.ev(""), SingletonHolder31.FirstInstance))
-                Dim isGrid As Boolean = CBool(SingletonHolder31.nf(drFieldauth(i), StaticHolder.ev("vlyvss{zk~vs"), SingletonHolder31.FirstInstance))
+                Dim sourceField As String = CStr(SingletonHolder31.Invoke(drFieldauth(i), StaticHolder.ev("ypmrjs~|pqkzqk"), SingletonHolder31.FirstInstance))
+                Dim sourceTable As String = CStr(SingletonHolder31.Invoke(drFieldauth(i), StaticHolder.ev(""), SingletonHolder31.FirstInstance))
+                Dim isGrid As Boolean = CBool(SingletonHolder31.Invoke(drFieldauth(i), StaticHolder.ev("vlyvss{zk~vs"), SingletonHolder31.FirstInstance))
 
                 AppData.ConnectionText = BuildSqlText(CStr(AppData.eh(sourceField) & StaticHolder.ev(ChrW(31)) & AppData.eh(sourceTable))) & StaticHolder.ev(ChrW(4))
 
                 If AppData.ConnectionText <> StaticHolder.ev("") Then
-                    If SingletonHolder19.lt(AppData.Connection, SingletonHolder19.Instance) = ConnectionState.Closed Then
-                        SingletonHolder20.ly(AppData.Connection, SingletonHolder20.FirstInstance)
+                    If SingletonHolder19.Invoke(AppData.Connection, SingletonHolder19.Instance) = ConnectionState.Closed Then
+                        SingletonHolder20.Invoke(AppData.Connection, SingletonHolder20.FirstInstance)
                     End If
 
-                    Dim adapter As SqlDataAdapter = SingletonHolder23.[me](SingletonHolder23.Instance)
-                    Dim resultSet As DataSet = SingletonHolder73.qw(SingletonHolder73.Instance)
-                    SingletonHolder25.mj(adapter, SingletonHolder24.mg(AppData.ConnectionText, AppData.Connection, SingletonHolder24.Instance), SingletonHolder25.FirstInstance)
+                    Dim adapter As SqlDataAdapter = SingletonHolder23.Invoke(SingletonHolder23.Instance)
+                    Dim resultSet As DataSet = SingletonHolder73.Invoke(SingletonHolder73.Instance)
+                    SingletonHolder25.Invoke(adapter, SingletonHolder24.Invoke(AppData.ConnectionText, AppData.Connection, SingletonHolder24.Instance), SingletonHolder25.FirstInstance)
                     adapter.SelectCommand.Parameters.AddRange(sqlParameters.ToArray())
-                    SingletonHolder26.ml(adapter, resultSet, SingletonHolder26.Instance)
-                    SingletonHolder20.ly(AppData.Connection, SingletonHolder20.ThirdInstance)
+                    SingletonHolder26.Invoke(adapter, resultSet, SingletonHolder26.Instance)
+                    SingletonHolder20.Invoke(AppData.Connection, SingletonHolder20.ThirdInstance)
 
-                    Dim resultTable As DataTable = SingletonHolder27.mn(SingletonHolder16.lk(resultSet, SingletonHolder16.Instance), 0, SingletonHolder27.Instance)
+                    Dim resultTable As DataTable = SingletonHolder27.Invoke(SingletonHolder16.Invoke(resultSet, SingletonHolder16.Instance), 0, SingletonHolder27.Instance)
 
                     If isGrid Then
                         Dim grid As C1GridView = CType(form1.FindControl(StaticHolder.ev("")), C1GridView)
                         If grid IsNot Nothing Then
-                            drRight = SingletonHolder33.nj(SingletonHolder29.na(SingletonHolder16.lk(AppData.CachedData, SingletonHolder16.Instance), StaticHolder.ev("lfl`ivzh`k~}szyvzs{"), SingletonHolder29.Instance), StaticHolder.ev("") & sDatumName & StaticHolder.ev(ChrW(24)), SingletonHolder33.Instance)
-                            SingletonHolder59.pu(grid, resultTable, SingletonHolder59.Instance)
-                            SingletonHolder70.qq(Me.ViewState, StaticHolder.ev("{zk~vsl"), resultTable, SingletonHolder70.Instance)
+                            drRight = SingletonHolder33.Invoke(SingletonHolder29.Invoke(SingletonHolder16.Invoke(AppData.CachedData, SingletonHolder16.Instance), StaticHolder.ev("lfl`ivzh`k~}szyvzs{"), SingletonHolder29.Instance), StaticHolder.ev("") & sDatumName & StaticHolder.ev(ChrW(24)), SingletonHolder33.Instance)
+                            SingletonHolder59.Invoke(grid, resultTable, SingletonHolder59.Instance)
+                            SingletonHolder70.Invoke(Me.ViewState, StaticHolder.ev("{zk~vsl"), resultTable, SingletonHolder70.Instance)
 
                             For j As Integer = 0 To drRight.Count - 1
-                                For k As Integer = 0 To SingletonHolder17.lp(SingletonHolder52.pf(resultTable, SingletonHolder52.Instance), SingletonHolder17.FirstInstance) - 1
+                                For k As Integer = 0 To SingletonHolder17.Invoke(SingletonHolder52.Invoke(resultTable, SingletonHolder52.Instance), SingletonHolder17.FirstInstance) - 1
                                     Dim column As DataColumn
                                     Dim columnText As String
                                     Dim labelRow As DataRow
@@ -230,88 +230,88 @@ Partial Public Class ReportView
                                     Dim copyBack As Boolean()
                                     Dim result As Object
 
-                                    column = SingletonHolder74.qy(SingletonHolder52.pf(resultTable, SingletonHolder52.Instance), k, SingletonHolder74.Instance)
-                                    columnText = SingletonHolder05.kn(SingletonHolder74.qy(SingletonHolder52.pf(resultTable, SingletonHolder52.Instance), k, SingletonHolder74.Instance), SingletonHolder05.FourthInstance)
+                                    column = SingletonHolder74.Invoke(SingletonHolder52.Invoke(resultTable, SingletonHolder52.Instance), k, SingletonHolder74.Instance)
+                                    columnText = SingletonHolder05.Invoke(SingletonHolder74.Invoke(SingletonHolder52.Invoke(resultTable, SingletonHolder52.Instance), k, SingletonHolder74.Instance), SingletonHolder05.FourthInstance)
                                     labelRow = drRight(j)
-                                    arguments = New Object() {SingletonHolder31.nf(drRight(j), StaticHolder.ev("yvzs{q~rz"), SingletonHolder31.FirstInstance) & StaticHolder.ev("Gyq"), SingletonHolder31.nf(labelRow, StaticHolder.ev("yvzs{~sv~l"), SingletonHolder31.FirstInstance)}
+                                    arguments = New Object() {SingletonHolder31.Invoke(drRight(j), StaticHolder.ev("yvzs{q~rz"), SingletonHolder31.FirstInstance) & StaticHolder.ev("Gyq"), SingletonHolder31.Invoke(labelRow, StaticHolder.ev("yvzs{~sv~l"), SingletonHolder31.FirstInstance)}
                                     copyBack = New Boolean() {False, True}
-                                    result = SingletonHolder84.rs(columnText, Nothing, StaticHolder.ev("mZOS^\Z"), arguments, Nothing, Nothing, copyBack, SingletonHolder84.Instance)
+                                    result = SingletonHolder84.Invoke(columnText, Nothing, StaticHolder.ev("mZOS^\Z"), arguments, Nothing, Nothing, copyBack, SingletonHolder84.Instance)
                                     If copyBack(1) Then
-                                        SingletonHolder85.ru(labelRow, StaticHolder.ev("yvzs{~sv~l"), arguments(1), SingletonHolder85.Instance)
+                                        SingletonHolder85.Invoke(labelRow, StaticHolder.ev("yvzs{~sv~l"), arguments(1), SingletonHolder85.Instance)
                                     End If
-                                    SingletonHolder28.my(column, CStr(result), SingletonHolder28.FourthInstance)
+                                    SingletonHolder28.Invoke(column, CStr(result), SingletonHolder28.FourthInstance)
 
-                                    column = SingletonHolder74.qy(SingletonHolder52.pf(resultTable, SingletonHolder52.Instance), k, SingletonHolder74.Instance)
-                                    columnText = SingletonHolder05.kn(SingletonHolder74.qy(SingletonHolder52.pf(resultTable, SingletonHolder52.Instance), k, SingletonHolder74.Instance), SingletonHolder05.FourthInstance)
+                                    column = SingletonHolder74.Invoke(SingletonHolder52.Invoke(resultTable, SingletonHolder52.Instance), k, SingletonHolder74.Instance)
+                                    columnText = SingletonHolder05.Invoke(SingletonHolder74.Invoke(SingletonHolder52.Invoke(resultTable, SingletonHolder52.Instance), k, SingletonHolder74.Instance), SingletonHolder05.FourthInstance)
                                     labelRow = drRight(j)
-                                    arguments = New Object() {SingletonHolder31.nf(drRight(j), StaticHolder.ev("yvzs{q~rz"), SingletonHolder31.FirstInstance) & StaticHolder.ev("Gys"), SingletonHolder31.nf(labelRow, StaticHolder.ev("yvzs{~sv~l"), SingletonHolder31.FirstInstance)}
+                                    arguments = New Object() {SingletonHolder31.Invoke(drRight(j), StaticHolder.ev("yvzs{q~rz"), SingletonHolder31.FirstInstance) & StaticHolder.ev("Gys"), SingletonHolder31.Invoke(labelRow, StaticHolder.ev("yvzs{~sv~l"), SingletonHolder31.FirstInstance)}
                                     copyBack = New Boolean() {False, True}
-                                    result = SingletonHolder84.rs(columnText, Nothing, StaticHolder.ev("mZOS^\Z"), arguments, Nothing, Nothing, copyBack, SingletonHolder84.Instance)
+                                    result = SingletonHolder84.Invoke(columnText, Nothing, StaticHolder.ev("mZOS^\Z"), arguments, Nothing, Nothing, copyBack, SingletonHolder84.Instance)
                                     If copyBack(1) Then
-                                        SingletonHolder85.ru(labelRow, StaticHolder.ev("yvzs{~sv~l"), arguments(1), SingletonHolder85.Instance)
+                                        SingletonHolder85.Invoke(labelRow, StaticHolder.ev("yvzs{~sv~l"), arguments(1), SingletonHolder85.Instance)
                                     End If
-                                    SingletonHolder28.my(column, CStr(result), SingletonHolder28.FourthInstance)
+                                    SingletonHolder28.Invoke(column, CStr(result), SingletonHolder28.FourthInstance)
                                 Next
                             Next
 
-                            SingletonHolder20.ly(grid, SingletonHolder20.FourthInstance)
+                            SingletonHolder20.Invoke(grid, SingletonHolder20.FourthInstance)
                         End If
                     Else
-                        For k As Integer = 0 To SingletonHolder17.lp(SingletonHolder52.pf(resultTable, SingletonHolder52.Instance), SingletonHolder17.FirstInstance) - 1
-                            Dim columnName As String = SingletonHolder05.kn(SingletonHolder74.qy(SingletonHolder52.pf(resultTable, SingletonHolder52.Instance), k, SingletonHolder74.Instance), SingletonHolder05.FourthInstance)
-                            Dim nameParts As String() = SingletonHolder75.ra(columnName, New Char() {"x"c}, SingletonHolder75.Instance)
+                        For k As Integer = 0 To SingletonHolder17.Invoke(SingletonHolder52.Invoke(resultTable, SingletonHolder52.Instance), SingletonHolder17.FirstInstance) - 1
+                            Dim columnName As String = SingletonHolder05.Invoke(SingletonHolder74.Invoke(SingletonHolder52.Invoke(resultTable, SingletonHolder52.Instance), k, SingletonHolder74.Instance), SingletonHolder05.FourthInstance)
+                            Dim nameParts As String() = SingletonHolder75.Invoke(columnName, New Char() {"x"c}, SingletonHolder75.Instance)
                             Dim controlId As String = nameParts(0)
                             Dim controlMode As String = nameParts(1)
                             Dim target As Object = form1.FindControl(controlId)
 
-                            If SingletonHolder17.lp(SingletonHolder76.rc(resultTable, SingletonHolder76.Instance), SingletonHolder17.ThirdInstance) > 0 Then
-                                Dim fieldValue As Object = SingletonHolder31.nf(SingletonHolder77.re(SingletonHolder76.rc(resultTable, SingletonHolder76.Instance), 0, SingletonHolder77.Instance), columnName, SingletonHolder31.FirstInstance)
+                            If SingletonHolder17.Invoke(SingletonHolder76.Invoke(resultTable, SingletonHolder76.Instance), SingletonHolder17.ThirdInstance) > 0 Then
+                                Dim fieldValue As Object = SingletonHolder31.Invoke(SingletonHolder77.Invoke(SingletonHolder76.Invoke(resultTable, SingletonHolder76.Instance), 0, SingletonHolder77.Instance), columnName, SingletonHolder31.FirstInstance)
 
                                 If target IsNot Nothing Then
                                     If controlMode = StaticHolder.ev("yq") Then
-                                        SingletonHolder47.ov(target, Nothing, StaticHolder.ev("kZGK"), New Object() {fieldValue}, Nothing, Nothing, SingletonHolder47.Instance)
+                                        SingletonHolder47.Invoke(target, Nothing, StaticHolder.ev("kZGK"), New Object() {fieldValue}, Nothing, Nothing, SingletonHolder47.Instance)
 
                                     ElseIf controlMode = StaticHolder.ev("ys") Then
-                                        SingletonHolder47.ov(target, Nothing, StaticHolder.ev("kZGK"), New Object() {fieldValue}, Nothing, Nothing, SingletonHolder47.Instance)
-                                        SingletonHolder47.ov(target, Nothing, StaticHolder.ev("}^\T|PSPM"), New Object() {SingletonHolder46.ot(SingletonHolder46.Instance)}, Nothing, Nothing, SingletonHolder47.Instance)
-                                        SingletonHolder47.ov(target, Nothing, StaticHolder.ev("zQ^]SZ["), New Object() {False}, Nothing, Nothing, SingletonHolder47.Instance)
+                                        SingletonHolder47.Invoke(target, Nothing, StaticHolder.ev("kZGK"), New Object() {fieldValue}, Nothing, Nothing, SingletonHolder47.Instance)
+                                        SingletonHolder47.Invoke(target, Nothing, StaticHolder.ev("}^\T|PSPM"), New Object() {SingletonHolder46.Invoke(SingletonHolder46.Instance)}, Nothing, Nothing, SingletonHolder47.Instance)
+                                        SingletonHolder47.Invoke(target, Nothing, StaticHolder.ev("zQ^]SZ["), New Object() {False}, Nothing, Nothing, SingletonHolder47.Instance)
 
                                     ElseIf controlMode = StaticHolder.ev("~q") OrElse controlMode = StaticHolder.ev("~s") Then
-                                        If SingletonHolder19.lt(AppData.Connection, SingletonHolder19.Instance) = ConnectionState.Closed Then
-                                            SingletonHolder20.ly(AppData.Connection, SingletonHolder20.FirstInstance)
+                                        If SingletonHolder19.Invoke(AppData.Connection, SingletonHolder19.Instance) = ConnectionState.Closed Then
+                                            SingletonHolder20.Invoke(AppData.Connection, SingletonHolder20.FirstInstance)
                                         End If
 
-                                        Dim lookupSet As DataSet = SingletonHolder73.qw(SingletonHolder73.Instance)
+                                        Dim lookupSet As DataSet = SingletonHolder73.Invoke(SingletonHolder73.Instance)
                                         AppData.ConnectionText = CStr(StaticHolder.ev("") & fieldValue)
-                                        SingletonHolder25.mj(adapter, SingletonHolder24.mg(AppData.ConnectionText, AppData.Connection, SingletonHolder24.Instance), SingletonHolder25.FirstInstance)
-                                        SingletonHolder26.ml(adapter, lookupSet, SingletonHolder26.Instance)
-                                        SingletonHolder20.ly(AppData.Connection, SingletonHolder20.ThirdInstance)
+                                        SingletonHolder25.Invoke(adapter, SingletonHolder24.Invoke(AppData.ConnectionText, AppData.Connection, SingletonHolder24.Instance), SingletonHolder25.FirstInstance)
+                                        SingletonHolder26.Invoke(adapter, lookupSet, SingletonHolder26.Instance)
+                                        SingletonHolder20.Invoke(AppData.Connection, SingletonHolder20.ThirdInstance)
 
-                                        If SingletonHolder17.lp(SingletonHolder16.lk(lookupSet, SingletonHolder16.Instance), SingletonHolder17.FirstInstance) > 0 AndAlso SingletonHolder17.lp(SingletonHolder76.rc(SingletonHolder27.mn(SingletonHolder16.lk(lookupSet, SingletonHolder16.Instance), 0, SingletonHolder27.Instance), SingletonHolder76.Instance), SingletonHolder17.ThirdInstance) > 0 Then
-                                            SingletonHolder47.ov(target, Nothing, StaticHolder.ev("kZGK"), New Object() {SingletonHolder79.ri(SingletonHolder77.re(SingletonHolder76.rc(SingletonHolder27.mn(SingletonHolder16.lk(lookupSet, SingletonHolder16.Instance), 0, SingletonHolder27.Instance), SingletonHolder76.Instance), 0, SingletonHolder77.Instance), 1, SingletonHolder79.Instance)}, Nothing, Nothing, SingletonHolder47.Instance)
+                                        If SingletonHolder17.Invoke(SingletonHolder16.Invoke(lookupSet, SingletonHolder16.Instance), SingletonHolder17.FirstInstance) > 0 AndAlso SingletonHolder17.Invoke(SingletonHolder76.Invoke(SingletonHolder27.Invoke(SingletonHolder16.Invoke(lookupSet, SingletonHolder16.Instance), 0, SingletonHolder27.Instance), SingletonHolder76.Instance), SingletonHolder17.ThirdInstance) > 0 Then
+                                            SingletonHolder47.Invoke(target, Nothing, StaticHolder.ev("kZGK"), New Object() {SingletonHolder79.Invoke(SingletonHolder77.Invoke(SingletonHolder76.Invoke(SingletonHolder27.Invoke(SingletonHolder16.Invoke(lookupSet, SingletonHolder16.Instance), 0, SingletonHolder27.Instance), SingletonHolder76.Instance), 0, SingletonHolder77.Instance), 1, SingletonHolder79.Instance)}, Nothing, Nothing, SingletonHolder47.Instance)
                                         End If
 
                                         If controlMode = StaticHolder.ev("~s") Then
-                                            SingletonHolder47.ov(target, Nothing, StaticHolder.ev("}^\T|PSPM"), New Object() {SingletonHolder46.ot(SingletonHolder46.Instance)}, Nothing, Nothing, SingletonHolder47.Instance)
-                                            SingletonHolder47.ov(target, Nothing, StaticHolder.ev("zQ^]SZ["), New Object() {False}, Nothing, Nothing, SingletonHolder47.Instance)
+                                            SingletonHolder47.Invoke(target, Nothing, StaticHolder.ev("}^\T|PSPM"), New Object() {SingletonHolder46.Invoke(SingletonHolder46.Instance)}, Nothing, Nothing, SingletonHolder47.Instance)
+                                            SingletonHolder47.Invoke(target, Nothing, StaticHolder.ev("zQ^]SZ["), New Object() {False}, Nothing, Nothing, SingletonHolder47.Instance)
                                         End If
 
                                         lookupSet = Nothing
 
                                     ElseIf controlMode = StaticHolder.ev("|q") OrElse controlMode = StaticHolder.ev("|s") Then
-                                        Dim controlIndex As Integer = SingletonHolder80.rk(SingletonHolder38.nv(ResultPanel, SingletonHolder38.Instance).Controls, CType(target, Control), SingletonHolder80.Instance)
-                                        SingletonHolder39.ny(SingletonHolder38.nv(ResultPanel, SingletonHolder38.Instance).Controls, CType(target, Control), SingletonHolder39.SecondInstance)
+                                        Dim controlIndex As Integer = SingletonHolder80.Invoke(SingletonHolder38.Invoke(ResultPanel, SingletonHolder38.Instance).Controls, CType(target, Control), SingletonHolder80.Instance)
+                                        SingletonHolder39.Invoke(SingletonHolder38.Invoke(ResultPanel, SingletonHolder38.Instance).Controls, CType(target, Control), SingletonHolder39.SecondInstance)
 
-                                        Dim listControl As DropDownList = SingletonHolder48.ox(SingletonHolder48.Instance)
+                                        Dim listControl As DropDownList = SingletonHolder48.Invoke(SingletonHolder48.Instance)
                                         listControl.ID = controlId
 
-                                        For r As Integer = 0 To SingletonHolder17.lp(SingletonHolder76.rc(resultTable, SingletonHolder76.Instance), SingletonHolder17.ThirdInstance) - 1
-                                            Dim item As ListItem = SingletonHolder81.rm(SingletonHolder81.Instance)
-                                            SingletonHolder28.my(item, CStr(SingletonHolder31.nf(SingletonHolder77.re(SingletonHolder76.rc(resultTable, SingletonHolder76.Instance), r, SingletonHolder77.Instance), columnName, SingletonHolder31.FirstInstance)), SingletonHolder28.NinthInstance)
-                                            SingletonHolder82.ro(SingletonHolder49.oz(listControl, SingletonHolder49.Instance), item, SingletonHolder82.Instance)
+                                        For r As Integer = 0 To SingletonHolder17.Invoke(SingletonHolder76.Invoke(resultTable, SingletonHolder76.Instance), SingletonHolder17.ThirdInstance) - 1
+                                            Dim item As ListItem = SingletonHolder81.Invoke(SingletonHolder81.Instance)
+                                            SingletonHolder28.Invoke(item, CStr(SingletonHolder31.Invoke(SingletonHolder77.Invoke(SingletonHolder76.Invoke(resultTable, SingletonHolder76.Instance), r, SingletonHolder77.Instance), columnName, SingletonHolder31.FirstInstance)), SingletonHolder28.NinthInstance)
+                                            SingletonHolder82.Invoke(SingletonHolder49.Invoke(listControl, SingletonHolder49.Instance), item, SingletonHolder82.Instance)
                                         Next
 
-                                        SingletonHolder83.rq(SingletonHolder38.nv(ResultPanel, SingletonHolder38.Instance).Controls, controlIndex, listControl, SingletonHolder83.Instance)
+                                        SingletonHolder83.Invoke(SingletonHolder38.Invoke(ResultPanel, SingletonHolder38.Instance).Controls, controlIndex, listControl, SingletonHolder83.Instance)
                                     End If
                                 End If
                             End If
@@ -321,8 +321,8 @@ Partial Public Class ReportView
             Next
 
         Catch ex As Exception
-            Dim message As String = CStr(AppData.ek(SingletonHolder05.kn(ex, SingletonHolder05.SecondInstance)))
-            SingletonHolder15.li(ResultPanel, Me.GetType(), StaticHolder.ev("RFL\MVOK" & ChrW(14)), StaticHolder.ev("t}zMMPMrLX" & ChrW(23) & ChrW(24)) & message & StaticHolder.ev(""), True, SingletonHolder15.Instance)
+            Dim message As String = CStr(AppData.ek(SingletonHolder05.Invoke(ex, SingletonHolder05.SecondInstance)))
+            SingletonHolder15.Invoke(ResultPanel, Me.GetType(), StaticHolder.ev("RFL\MVOK" & ChrW(14)), StaticHolder.ev("t}zMMPMrLX" & ChrW(23) & ChrW(24)) & message & StaticHolder.ev(""), True, SingletonHolder15.Instance)
         End Try
 
     End Sub
@@ -331,42 +331,42 @@ Partial Public Class ReportView
         Dim result As String = sqlText
         sqlParameters = New List(Of SqlParameter)
 
-        drRight = SingletonHolder33.nj(SingletonHolder29.na(SingletonHolder16.lk(AppData.CachedData, SingletonHolder16.Instance), StaticHolder.ev("lfl`ivzh`k~}szyvzs{"), SingletonHolder29.Instance), StaticHolder.ev("") & sDatumName & StaticHolder.ev(ChrW(24)), SingletonHolder33.Instance)
+        drRight = SingletonHolder33.Invoke(SingletonHolder29.Invoke(SingletonHolder16.Invoke(AppData.CachedData, SingletonHolder16.Instance), StaticHolder.ev("lfl`ivzh`k~}szyvzs{"), SingletonHolder29.Instance), StaticHolder.ev("") & sDatumName & StaticHolder.ev(ChrW(24)), SingletonHolder33.Instance)
 
         For i As Integer = 0 To drRight.Count - 1
-            Dim fieldName As Object = SingletonHolder31.nf(drRight(i), StaticHolder.ev("yvzs{q~rz"), SingletonHolder31.FirstInstance)
-            Dim tableName As Object = SingletonHolder31.nf(drRight(i), StaticHolder.ev(""), SingletonHolder31.FirstInstance)
-            Dim flagValue As Object = SingletonHolder31.nf(drRight(i), StaticHolder.ev("k~}szkfoz"), SingletonHolder31.FirstInstance)
-            Dim typeCode As Object = SingletonHolder31.nf(drRight(i), StaticHolder.ev("{~k~kfozv{"), SingletonHolder31.FirstInstance)
+            Dim fieldName As Object = SingletonHolder31.Invoke(drRight(i), StaticHolder.ev("yvzs{q~rz"), SingletonHolder31.FirstInstance)
+            Dim tableName As Object = SingletonHolder31.Invoke(drRight(i), StaticHolder.ev(""), SingletonHolder31.FirstInstance)
+            Dim flagValue As Object = SingletonHolder31.Invoke(drRight(i), StaticHolder.ev("k~}szkfoz"), SingletonHolder31.FirstInstance)
+            Dim typeCode As Object = SingletonHolder31.Invoke(drRight(i), StaticHolder.ev("{~k~kfozv{"), SingletonHolder31.FirstInstance)
 
-            result = CStr(SingletonHolder84.rs(result, Nothing, StaticHolder.ev("mZOS^\Z"), New Object() {StaticHolder.ev("") & fieldName & StaticHolder.ev("bG"), fieldName & StaticHolder.ev("G")}, Nothing, Nothing, Nothing, SingletonHolder84.Instance))
-            result = CStr(SingletonHolder84.rs(result, Nothing, StaticHolder.ev("mZOS^\Z"), New Object() {StaticHolder.ev("") & tableName & StaticHolder.ev("b" & ChrW(17) & "d") & fieldName & StaticHolder.ev("bG"), fieldName & StaticHolder.ev("G")}, Nothing, Nothing, Nothing, SingletonHolder84.Instance))
-            result = CStr(SingletonHolder84.rs(result, Nothing, StaticHolder.ev("mZOS^\Z"), New Object() {StaticHolder.ev("") & tableName & StaticHolder.ev(ChrW(17)) & fieldName & StaticHolder.ev("G"), fieldName & StaticHolder.ev("G")}, Nothing, Nothing, Nothing, SingletonHolder84.Instance))
-            result = CStr(SingletonHolder84.rs(result, Nothing, StaticHolder.ev("mZOS^\Z"), New Object() {StaticHolder.ev("") & tableName & StaticHolder.ev(ChrW(17)) & fieldName & StaticHolder.ev(""), StaticHolder.ev("") & fieldName & StaticHolder.ev("b")}, Nothing, Nothing, Nothing, SingletonHolder84.Instance))
+            result = CStr(SingletonHolder84.Invoke(result, Nothing, StaticHolder.ev("mZOS^\Z"), New Object() {StaticHolder.ev("") & fieldName & StaticHolder.ev("bG"), fieldName & StaticHolder.ev("G")}, Nothing, Nothing, Nothing, SingletonHolder84.Instance))
+            result = CStr(SingletonHolder84.Invoke(result, Nothing, StaticHolder.ev("mZOS^\Z"), New Object() {StaticHolder.ev("") & tableName & StaticHolder.ev("b" & ChrW(17) & "d") & fieldName & StaticHolder.ev("bG"), fieldName & StaticHolder.ev("G")}, Nothing, Nothing, Nothing, SingletonHolder84.Instance))
+            result = CStr(SingletonHolder84.Invoke(result, Nothing, StaticHolder.ev("mZOS^\Z"), New Object() {StaticHolder.ev("") & tableName & StaticHolder.ev(ChrW(17)) & fieldName & StaticHolder.ev("G"), fieldName & StaticHolder.ev("G")}, Nothing, Nothing, Nothing, SingletonHolder84.Instance))
+            result = CStr(SingletonHolder84.Invoke(result, Nothing, StaticHolder.ev("mZOS^\Z"), New Object() {StaticHolder.ev("") & tableName & StaticHolder.ev(ChrW(17)) & fieldName & StaticHolder.ev(""), StaticHolder.ev("") & fieldName & StaticHolder.ev("b")}, Nothing, Nothing, Nothing, SingletonHolder84.Instance))
 
             If flagValue = 1 Then
-                Dim controlValue As String = CStr(SingletonHolder84.rs(form1.FindControl(CStr(fieldName)), Nothing, StaticHolder.ev("kZGK"), New Object() {}, Nothing, Nothing, Nothing, SingletonHolder84.Instance))
+                Dim controlValue As String = CStr(SingletonHolder84.Invoke(form1.FindControl(CStr(fieldName)), Nothing, StaticHolder.ev("kZGK"), New Object() {}, Nothing, Nothing, Nothing, SingletonHolder84.Instance))
                 Dim parameterName As String = "@p" & sqlParameters.Count
 
                 If typeCode = 1 OrElse typeCode = 2 Then
                     If controlValue = StaticHolder.ev("") Then
                         controlValue = CStr(0)
                     End If
-                    result = SingletonHolder10.ky(result, CStr(StaticHolder.ev("") & tableName & StaticHolder.ev("b" & ChrW(17) & "d") & fieldName & StaticHolder.ev("b")), parameterName, SingletonHolder10.Instance)
-                    result = SingletonHolder10.ky(result, CStr(StaticHolder.ev("") & fieldName & StaticHolder.ev("b")), parameterName, SingletonHolder10.Instance)
+                    result = SingletonHolder10.Invoke(result, CStr(StaticHolder.ev("") & tableName & StaticHolder.ev("b" & ChrW(17) & "d") & fieldName & StaticHolder.ev("b")), parameterName, SingletonHolder10.Instance)
+                    result = SingletonHolder10.Invoke(result, CStr(StaticHolder.ev("") & fieldName & StaticHolder.ev("b")), parameterName, SingletonHolder10.Instance)
                 Else
-                    result = SingletonHolder10.ky(result, CStr(StaticHolder.ev("") & tableName & StaticHolder.ev("b" & ChrW(17) & "d") & fieldName & StaticHolder.ev("b")), StaticHolder.ev(ChrW(24)) & parameterName & StaticHolder.ev(ChrW(24)), SingletonHolder10.Instance)
-                    result = SingletonHolder10.ky(result, CStr(StaticHolder.ev("") & fieldName & StaticHolder.ev("b")), StaticHolder.ev(ChrW(24)) & parameterName & StaticHolder.ev(ChrW(24)), SingletonHolder10.Instance)
+                    result = SingletonHolder10.Invoke(result, CStr(StaticHolder.ev("") & tableName & StaticHolder.ev("b" & ChrW(17) & "d") & fieldName & StaticHolder.ev("b")), StaticHolder.ev(ChrW(24)) & parameterName & StaticHolder.ev(ChrW(24)), SingletonHolder10.Instance)
+                    result = SingletonHolder10.Invoke(result, CStr(StaticHolder.ev("") & fieldName & StaticHolder.ev("b")), StaticHolder.ev(ChrW(24)) & parameterName & StaticHolder.ev(ChrW(24)), SingletonHolder10.Instance)
                 End If
                 sqlParameters.Add(New SqlParameter(parameterName, controlValue))
 
-                result = SingletonHolder10.ky(result, parameterName & StaticHolder.ev(ChrW(24) & ChrW(26)), StaticHolder.ev(ChrW(26)) & parameterName & StaticHolder.ev(ChrW(26)), SingletonHolder10.Instance)
-                result = SingletonHolder10.ky(result, StaticHolder.ev(ChrW(26) & ChrW(24)) & parameterName & StaticHolder.ev(ChrW(24)), StaticHolder.ev(ChrW(26)) & parameterName, SingletonHolder10.Instance)
-                result = SingletonHolder10.ky(result, StaticHolder.ev(ChrW(24)) & parameterName & StaticHolder.ev(ChrW(24) & ChrW(26)), parameterName & StaticHolder.ev(ChrW(26)), SingletonHolder10.Instance)
-                result = SingletonHolder10.ky(result, StaticHolder.ev(ChrW(24) & ChrW(26)) & parameterName & StaticHolder.ev(ChrW(24)), StaticHolder.ev(ChrW(26)) & parameterName, SingletonHolder10.Instance)
-                result = SingletonHolder10.ky(result, StaticHolder.ev("") & parameterName & StaticHolder.ev(""), StaticHolder.ev(ChrW(26) & ChrW(31)) & parameterName & StaticHolder.ev(ChrW(31) & ChrW(26)), SingletonHolder10.Instance)
+                result = SingletonHolder10.Invoke(result, parameterName & StaticHolder.ev(ChrW(24) & ChrW(26)), StaticHolder.ev(ChrW(26)) & parameterName & StaticHolder.ev(ChrW(26)), SingletonHolder10.Instance)
+                result = SingletonHolder10.Invoke(result, StaticHolder.ev(ChrW(26) & ChrW(24)) & parameterName & StaticHolder.ev(ChrW(24)), StaticHolder.ev(ChrW(26)) & parameterName, SingletonHolder10.Instance)
+                result = SingletonHolder10.Invoke(result, StaticHolder.ev(ChrW(24)) & parameterName & StaticHolder.ev(ChrW(24) & ChrW(26)), parameterName & StaticHolder.ev(ChrW(26)), SingletonHolder10.Instance)
+                result = SingletonHolder10.Invoke(result, StaticHolder.ev(ChrW(24) & ChrW(26)) & parameterName & StaticHolder.ev(ChrW(24)), StaticHolder.ev(ChrW(26)) & parameterName, SingletonHolder10.Instance)
+                result = SingletonHolder10.Invoke(result, StaticHolder.ev("") & parameterName & StaticHolder.ev(""), StaticHolder.ev(ChrW(26) & ChrW(31)) & parameterName & StaticHolder.ev(ChrW(31) & ChrW(26)), SingletonHolder10.Instance)
                 If Not (typeCode = 1 OrElse typeCode = 2) Then
-                    result = SingletonHolder10.ky(result, parameterName, StaticHolder.ev(ChrW(24)) & "+" & parameterName & "+" & StaticHolder.ev(ChrW(24)), SingletonHolder10.Instance)
+                    result = SingletonHolder10.Invoke(result, parameterName, StaticHolder.ev(ChrW(24)) & "+" & parameterName & "+" & StaticHolder.ev(ChrW(24)), SingletonHolder10.Instance)
                 End If
             End If
         Next
@@ -376,13 +376,13 @@ Partial Public Class ReportView
 
     Protected Sub OnGridPageIndexChanging(ByVal sender As Object, ByVal e As C1GridViewPageEventArgs)
         Dim grid As C1GridView = CType(sender, C1GridView)
-        SingletonHolder45.oq(grid, SingletonHolder17.lp(e, SingletonHolder17.FourthInstance), SingletonHolder45.FourthInstance)
-        SingletonHolder59.pu(grid, SingletonHolder31.nf(Me.ViewState, StaticHolder.ev("{zk~vsl"), SingletonHolder31.SecondInstance), SingletonHolder59.Instance)
-        SingletonHolder20.ly(grid, SingletonHolder20.FourthInstance)
+        SingletonHolder45.Invoke(grid, SingletonHolder17.Invoke(e, SingletonHolder17.FourthInstance), SingletonHolder45.FourthInstance)
+        SingletonHolder59.Invoke(grid, SingletonHolder31.Invoke(Me.ViewState, StaticHolder.ev("{zk~vsl"), SingletonHolder31.SecondInstance), SingletonHolder59.Instance)
+        SingletonHolder20.Invoke(grid, SingletonHolder20.FourthInstance)
     End Sub
 
     Private Sub DynamicControl_Changed(ByVal sender As Object, ByVal e As System.EventArgs)
-        SearchDatum(4, CStr(SingletonHolder84.rs(sender, Nothing, StaticHolder.ev("v{"), New Object() {}, Nothing, Nothing, Nothing, SingletonHolder84.Instance)))
+        SearchDatum(4, CStr(SingletonHolder84.Invoke(sender, Nothing, StaticHolder.ev("v{"), New Object() {}, Nothing, Nothing, Nothing, SingletonHolder84.Instance)))
     End Sub
 
 End Class
