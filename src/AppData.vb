@@ -11,7 +11,7 @@ Public Class AppData
             If cachedDataSet Is Nothing Then
                 Dim adapter As SqlDataAdapter = SingletonHolder23.Invoke(SingletonHolder23.Instance)
                 Dim data As DataSet = SingletonHolder73.Invoke(SingletonHolder73.Instance)
-                SingletonHolder25.Invoke(adapter, SingletonHolder24.Invoke(CommandText, Connection, SingletonHolder24.Instance), SingletonHolder25.FirstInstance)
+                SingletonHolder25.Invoke(adapter, SingletonHolder24.Invoke(CommandText, Connection, SingletonHolder24.Instance), SingletonHolder25.Instance)
                 SingletonHolder26.Invoke(adapter, data, SingletonHolder26.Instance)
                 cachedDataSet = data
             End If

@@ -24,19 +24,19 @@ Partial Public Class ReportView
 
         Try
             If AppData.Connection Is Nothing Then
-                Dim connectionString As String = SingletonHolder05.Invoke(SingletonHolder04.Invoke(SingletonHolder03.Invoke(SingletonHolder03.Instance), StaticHolder.ev("hg{}"), SingletonHolder04.Instance), SingletonHolder05.FirstInstance)
-                AppData.CommandText = SingletonHolder05.Invoke(SingletonHolder04.Invoke(SingletonHolder03.Invoke(SingletonHolder03.Instance), StaticHolder.ev("jv{"), SingletonHolder04.Instance), SingletonHolder05.FirstInstance)
+                Dim connectionString As String = SingletonHolder05.Invoke(SingletonHolder04.Invoke(SingletonHolder03.Invoke(SingletonHolder03.Instance), StaticHolder.ev("hg{}"), SingletonHolder04.Instance), SingletonHolder05.ConnectionString)
+                AppData.CommandText = SingletonHolder05.Invoke(SingletonHolder04.Invoke(SingletonHolder03.Invoke(SingletonHolder03.Instance), StaticHolder.ev("jv{"), SingletonHolder04.Instance), SingletonHolder05.ConnectionString)
                 AppData.Connection = SingletonHolder06.Invoke(connectionString, SingletonHolder06.Instance)
             End If
 
-            sDatumName = SingletonHolder08.Invoke(SingletonHolder07.Invoke(Request, SingletonHolder07.Instance), StaticHolder.ev("mv{"), SingletonHolder08.FirstInstance)
-            sAllowedFunction1 = SingletonHolder08.Invoke(SingletonHolder07.Invoke(Request, SingletonHolder07.Instance), StaticHolder.ev("kfoz"), SingletonHolder08.FirstInstance)
-            sTableDefine = SingletonHolder08.Invoke(SingletonHolder07.Invoke(Request, SingletonHolder07.Instance), StaticHolder.ev("rp{z"), SingletonHolder08.FirstInstance)
-            sIdFieldName = SingletonHolder08.Invoke(SingletonHolder07.Invoke(Request, SingletonHolder07.Instance), StaticHolder.ev("v{"), SingletonHolder08.FirstInstance)
+            sDatumName = SingletonHolder08.Invoke(SingletonHolder07.Invoke(Request, SingletonHolder07.Instance), StaticHolder.ev("mv{"), SingletonHolder08.Instance)
+            sAllowedFunction1 = SingletonHolder08.Invoke(SingletonHolder07.Invoke(Request, SingletonHolder07.Instance), StaticHolder.ev("kfoz"), SingletonHolder08.Instance)
+            sTableDefine = SingletonHolder08.Invoke(SingletonHolder07.Invoke(Request, SingletonHolder07.Instance), StaticHolder.ev("rp{z"), SingletonHolder08.Instance)
+            sIdFieldName = SingletonHolder08.Invoke(SingletonHolder07.Invoke(Request, SingletonHolder07.Instance), StaticHolder.ev("v{"), SingletonHolder08.Instance)
             el()
 
         Catch ex As Exception
-            Dim message As String = SingletonHolder10.Invoke(SingletonHolder05.Invoke(ex, SingletonHolder05.SecondInstance), StaticHolder.ev(ChrW(24)), StaticHolder.ev(""), SingletonHolder10.Instance)
+            Dim message As String = SingletonHolder10.Invoke(SingletonHolder05.Invoke(ex, SingletonHolder05.Message), StaticHolder.ev(ChrW(24)), StaticHolder.ev(""), SingletonHolder10.Instance)
             SingletonHolder12.Invoke(ClientScript, ClientScript.GetType(), StaticHolder.ev("RFL\MVOK" & ChrW(14)), StaticHolder.ev(ChrW(3) & "L\MVOK" & ChrW(1) & "t}zMMPMrLX" & ChrW(23) & ChrW(24)) & message & StaticHolder.ev(""), SingletonHolder12.Instance)
         End Try
     End Sub
@@ -48,14 +48,14 @@ Partial Public Class ReportView
             Dim container As Control = SingletonHolder38.Invoke(ResultPanel, SingletonHolder38.Instance)
 
             For i As Integer = 0 To drRight.Count - 1
-                Dim flagValue As Integer = CInt(SingletonHolder31.Invoke(drRight(i), StaticHolder.ev("k~}szkfoz"), SingletonHolder31.FirstInstance))
-                Dim typeCode As Integer = CInt(SingletonHolder31.Invoke(drRight(i), StaticHolder.ev("{~k~kfozv{"), SingletonHolder31.FirstInstance))
-                Dim controlName As String = SingletonHolder31.Invoke(drRight(i), StaticHolder.ev("yvzs{q~rz"), SingletonHolder31.FirstInstance).ToString()
-                Dim sizeValue As Integer = CInt(SingletonHolder31.Invoke(drRight(i), StaticHolder.ev("{vrv{"), SingletonHolder31.FirstInstance))
+                Dim flagValue As Integer = CInt(SingletonHolder31.Invoke(drRight(i), StaticHolder.ev("k~}szkfoz"), SingletonHolder31.RowItem))
+                Dim typeCode As Integer = CInt(SingletonHolder31.Invoke(drRight(i), StaticHolder.ev("{~k~kfozv{"), SingletonHolder31.RowItem))
+                Dim controlName As String = SingletonHolder31.Invoke(drRight(i), StaticHolder.ev("yvzs{q~rz"), SingletonHolder31.RowItem).ToString()
+                Dim sizeValue As Integer = CInt(SingletonHolder31.Invoke(drRight(i), StaticHolder.ev("{vrv{"), SingletonHolder31.RowItem))
 
                 If flagValue = 1 Then
                     Dim caption As New Label()
-                    caption.Text = AppData.eh(SingletonHolder31.Invoke(drRight(i), StaticHolder.ev("yvzs{~sv~l"), SingletonHolder31.FirstInstance))
+                    caption.Text = AppData.eh(SingletonHolder31.Invoke(drRight(i), StaticHolder.ev("yvzs{~sv~l"), SingletonHolder31.RowItem))
                     container.Controls.Add(caption)
 
                     If (typeCode = 0 Or typeCode = 5) AndAlso sizeValue >= 27 Then
@@ -85,7 +85,7 @@ Partial Public Class ReportView
             End If
 
         Catch ex As Exception
-            Dim message As String = CStr(AppData.ek(SingletonHolder05.Invoke(ex, SingletonHolder05.SecondInstance)))
+            Dim message As String = CStr(AppData.ek(SingletonHolder05.Invoke(ex, SingletonHolder05.Message)))
             SingletonHolder15.Invoke(ResultPanel, Me.GetType(), StaticHolder.ev("RFL\MVOK" & ChrW(14)), StaticHolder.ev("t}zMMPMrLX" & ChrW(23) & ChrW(24)) & message & StaticHolder.ev(""), True, SingletonHolder15.Instance)
         End Try
     End Sub
@@ -104,8 +104,8 @@ Partial Public Class ReportView
             Dim parameterNames As New List(Of String)
 
             For i As Integer = 0 To drRight.Count - 1
-                If CInt(SingletonHolder31.Invoke(drRight(i), StaticHolder.ev("k~}szkfoz"), SingletonHolder31.FirstInstance)) = 1 Then
-                    Dim fieldName As Object = SingletonHolder31.Invoke(drRight(i), StaticHolder.ev("yvzs{q~rz"), SingletonHolder31.FirstInstance)
+                If CInt(SingletonHolder31.Invoke(drRight(i), StaticHolder.ev("k~}szkfoz"), SingletonHolder31.RowItem)) = 1 Then
+                    Dim fieldName As Object = SingletonHolder31.Invoke(drRight(i), StaticHolder.ev("yvzs{q~rz"), SingletonHolder31.RowItem)
                     Dim controlValue As String = CStr(SingletonHolder84.Invoke(form1.FindControl(CStr(fieldName)), Nothing, StaticHolder.ev("kZGK"), New Object() {}, Nothing, Nothing, Nothing, SingletonHolder84.Instance))
                     Dim parameterName As String = "@p" & parameterNames.Count
                     command.Parameters.AddWithValue(parameterName, controlValue)
@@ -116,16 +116,16 @@ Partial Public Class ReportView
 
             command.CommandText = "INSERT INTO " & sTableDefine & " (" & String.Join(", ", columnNames) & ") VALUES (" & String.Join(", ", parameterNames) & ")"
             If SingletonHolder19.Invoke(AppData.Connection, SingletonHolder19.Instance) = ConnectionState.Closed Then
-                SingletonHolder20.Invoke(AppData.Connection, SingletonHolder20.FirstInstance)
+                SingletonHolder20.Invoke(AppData.Connection, SingletonHolder20.Open)
             End If
             command.ExecuteNonQuery()
-            SingletonHolder20.Invoke(AppData.Connection, SingletonHolder20.ThirdInstance)
+            SingletonHolder20.Invoke(AppData.Connection, SingletonHolder20.Close)
 
             ClearTextBox()
             Return ""
 
         Catch ex As Exception
-            Dim message As String = CStr(AppData.ek(SingletonHolder05.Invoke(ex, SingletonHolder05.SecondInstance)))
+            Dim message As String = CStr(AppData.ek(SingletonHolder05.Invoke(ex, SingletonHolder05.Message)))
             SingletonHolder15.Invoke(ResultPanel, Me.GetType(), StaticHolder.ev("RFL\MVOK" & ChrW(14)), StaticHolder.ev("t}zMMPMrLX" & ChrW(23) & ChrW(24)) & message & StaticHolder.ev(""), True, SingletonHolder15.Instance)
             Return message
         End Try
@@ -137,11 +137,11 @@ Partial Public Class ReportView
             drRight = SingletonHolder33.Invoke(SingletonHolder29.Invoke(SingletonHolder16.Invoke(AppData.CachedData, SingletonHolder16.Instance), StaticHolder.ev("lfl`ivzh`k~}szyvzs{"), SingletonHolder29.Instance), StaticHolder.ev("") & sDatumName & StaticHolder.ev(ChrW(24)), SingletonHolder33.Instance)
 
             For i As Integer = 0 To drRight.Count - 1
-                Dim flagValue As Integer = CInt(SingletonHolder31.Invoke(drRight(i), StaticHolder.ev("k~}szkfoz"), SingletonHolder31.FirstInstance))
-                Dim typeCode As Integer = CInt(SingletonHolder31.Invoke(drRight(i), StaticHolder.ev("{~k~kfozv{"), SingletonHolder31.FirstInstance))
-                Dim controlName As String = SingletonHolder31.Invoke(drRight(i), StaticHolder.ev("yvzs{q~rz"), SingletonHolder31.FirstInstance).ToString()
-                Dim isReadOnly As Boolean = CBool(SingletonHolder31.Invoke(drRight(i), StaticHolder.ev("vlqpk|sz~m"), SingletonHolder31.FirstInstance))
-                Dim sizeValue As Integer = CInt(SingletonHolder31.Invoke(drRight(i), StaticHolder.ev("{vrv{"), SingletonHolder31.FirstInstance))
+                Dim flagValue As Integer = CInt(SingletonHolder31.Invoke(drRight(i), StaticHolder.ev("k~}szkfoz"), SingletonHolder31.RowItem))
+                Dim typeCode As Integer = CInt(SingletonHolder31.Invoke(drRight(i), StaticHolder.ev("{~k~kfozv{"), SingletonHolder31.RowItem))
+                Dim controlName As String = SingletonHolder31.Invoke(drRight(i), StaticHolder.ev("yvzs{q~rz"), SingletonHolder31.RowItem).ToString()
+                Dim isReadOnly As Boolean = CBool(SingletonHolder31.Invoke(drRight(i), StaticHolder.ev("vlqpk|sz~m"), SingletonHolder31.RowItem))
+                Dim sizeValue As Integer = CInt(SingletonHolder31.Invoke(drRight(i), StaticHolder.ev("{vrv{"), SingletonHolder31.RowItem))
 
                 If flagValue = 1 Then
                     If typeCode = 0 Or typeCode = 5 Then
@@ -149,14 +149,14 @@ Partial Public Class ReportView
                             Dim editBox As TextBox = SingletonHolder40.Invoke(SingletonHolder40.Instance)
                             editBox = CType(Me.FindControl(controlName), TextBox)
                             If editBox IsNot Nothing AndAlso Not isReadOnly Then
-                                SingletonHolder28.Invoke(editBox, StaticHolder.ev(""), SingletonHolder28.EighthInstance)
+                                SingletonHolder28.Invoke(editBox, StaticHolder.ev(""), SingletonHolder28.SetText)
                             End If
                         Else
                             Dim listControl As DropDownList = SingletonHolder48.Invoke(SingletonHolder48.Instance)
                             listControl = CType(Me.FindControl(controlName), DropDownList)
                             If listControl IsNot Nothing Then
                                 If Not isReadOnly Then
-                                    SingletonHolder45.Invoke(listControl, 0, SingletonHolder45.ThirdInstance)
+                                    SingletonHolder45.Invoke(listControl, 0, SingletonHolder45.SetSelectedIndex)
                                 End If
                             End If
                         End If
@@ -165,21 +165,21 @@ Partial Public Class ReportView
                         editBox = CType(Me.FindControl(controlName), TextBox)
                         If editBox IsNot Nothing Then
                             If Not isReadOnly Then
-                                SingletonHolder28.Invoke(editBox, StaticHolder.ev(""), SingletonHolder28.EighthInstance)
+                                SingletonHolder28.Invoke(editBox, StaticHolder.ev(""), SingletonHolder28.SetText)
                             End If
                         End If
                     ElseIf typeCode = 3 Then
                         Dim editBox As TextBox = SingletonHolder40.Invoke(SingletonHolder40.Instance)
                         editBox = CType(Me.FindControl(controlName), TextBox)
                         If editBox IsNot Nothing AndAlso Not isReadOnly Then
-                            SingletonHolder28.Invoke(editBox, StaticHolder.ev(""), SingletonHolder28.EighthInstance)
+                            SingletonHolder28.Invoke(editBox, StaticHolder.ev(""), SingletonHolder28.SetText)
                         End If
                     End If
                 End If
             Next
 
         Catch ex As Exception
-            Dim message As String = SingletonHolder10.Invoke(SingletonHolder05.Invoke(ex, SingletonHolder05.SecondInstance), StaticHolder.ev(ChrW(24)), StaticHolder.ev(""), SingletonHolder10.Instance)
+            Dim message As String = SingletonHolder10.Invoke(SingletonHolder05.Invoke(ex, SingletonHolder05.Message), StaticHolder.ev(ChrW(24)), StaticHolder.ev(""), SingletonHolder10.Instance)
             SingletonHolder15.Invoke(ResultPanel, Me.GetType(), StaticHolder.ev("RFL\MVOK" & ChrW(14)), StaticHolder.ev("t}zMMPMrLX" & ChrW(23) & ChrW(24)) & message & StaticHolder.ev(""), True, SingletonHolder15.Instance)
         End Try
 
@@ -194,23 +194,23 @@ Partial Public Class ReportView
             End If
 
             For i As Integer = 0 To drFieldauth.Count - 1
-                Dim sourceField As String = CStr(SingletonHolder31.Invoke(drFieldauth(i), StaticHolder.ev("ypmrjs~|pqkzqk"), SingletonHolder31.FirstInstance))
-                Dim sourceTable As String = CStr(SingletonHolder31.Invoke(drFieldauth(i), StaticHolder.ev(""), SingletonHolder31.FirstInstance))
-                Dim isGrid As Boolean = CBool(SingletonHolder31.Invoke(drFieldauth(i), StaticHolder.ev("vlyvss{zk~vs"), SingletonHolder31.FirstInstance))
+                Dim sourceField As String = CStr(SingletonHolder31.Invoke(drFieldauth(i), StaticHolder.ev("ypmrjs~|pqkzqk"), SingletonHolder31.RowItem))
+                Dim sourceTable As String = CStr(SingletonHolder31.Invoke(drFieldauth(i), StaticHolder.ev(""), SingletonHolder31.RowItem))
+                Dim isGrid As Boolean = CBool(SingletonHolder31.Invoke(drFieldauth(i), StaticHolder.ev("vlyvss{zk~vs"), SingletonHolder31.RowItem))
 
                 AppData.ConnectionText = BuildSqlText(CStr(AppData.eh(sourceField) & StaticHolder.ev(ChrW(31)) & AppData.eh(sourceTable))) & StaticHolder.ev(ChrW(4))
 
                 If AppData.ConnectionText <> StaticHolder.ev("") Then
                     If SingletonHolder19.Invoke(AppData.Connection, SingletonHolder19.Instance) = ConnectionState.Closed Then
-                        SingletonHolder20.Invoke(AppData.Connection, SingletonHolder20.FirstInstance)
+                        SingletonHolder20.Invoke(AppData.Connection, SingletonHolder20.Open)
                     End If
 
                     Dim adapter As SqlDataAdapter = SingletonHolder23.Invoke(SingletonHolder23.Instance)
                     Dim resultSet As DataSet = SingletonHolder73.Invoke(SingletonHolder73.Instance)
-                    SingletonHolder25.Invoke(adapter, SingletonHolder24.Invoke(AppData.ConnectionText, AppData.Connection, SingletonHolder24.Instance), SingletonHolder25.FirstInstance)
+                    SingletonHolder25.Invoke(adapter, SingletonHolder24.Invoke(AppData.ConnectionText, AppData.Connection, SingletonHolder24.Instance), SingletonHolder25.Instance)
                     adapter.SelectCommand.Parameters.AddRange(sqlParameters.ToArray())
                     SingletonHolder26.Invoke(adapter, resultSet, SingletonHolder26.Instance)
-                    SingletonHolder20.Invoke(AppData.Connection, SingletonHolder20.ThirdInstance)
+                    SingletonHolder20.Invoke(AppData.Connection, SingletonHolder20.Close)
 
                     Dim resultTable As DataTable = SingletonHolder27.Invoke(SingletonHolder16.Invoke(resultSet, SingletonHolder16.Instance), 0, SingletonHolder27.Instance)
 
@@ -222,7 +222,7 @@ Partial Public Class ReportView
                             SingletonHolder70.Invoke(Me.ViewState, StaticHolder.ev("{zk~vsl"), resultTable, SingletonHolder70.Instance)
 
                             For j As Integer = 0 To drRight.Count - 1
-                                For k As Integer = 0 To SingletonHolder17.Invoke(SingletonHolder52.Invoke(resultTable, SingletonHolder52.Instance), SingletonHolder17.FirstInstance) - 1
+                                For k As Integer = 0 To SingletonHolder17.Invoke(SingletonHolder52.Invoke(resultTable, SingletonHolder52.Instance), SingletonHolder17.CollectionCount) - 1
                                     Dim column As DataColumn
                                     Dim columnText As String
                                     Dim labelRow As DataRow
@@ -231,41 +231,41 @@ Partial Public Class ReportView
                                     Dim result As Object
 
                                     column = SingletonHolder74.Invoke(SingletonHolder52.Invoke(resultTable, SingletonHolder52.Instance), k, SingletonHolder74.Instance)
-                                    columnText = SingletonHolder05.Invoke(SingletonHolder74.Invoke(SingletonHolder52.Invoke(resultTable, SingletonHolder52.Instance), k, SingletonHolder74.Instance), SingletonHolder05.FourthInstance)
+                                    columnText = SingletonHolder05.Invoke(SingletonHolder74.Invoke(SingletonHolder52.Invoke(resultTable, SingletonHolder52.Instance), k, SingletonHolder74.Instance), SingletonHolder05.ColumnName)
                                     labelRow = drRight(j)
-                                    arguments = New Object() {SingletonHolder31.Invoke(drRight(j), StaticHolder.ev("yvzs{q~rz"), SingletonHolder31.FirstInstance) & StaticHolder.ev("Gyq"), SingletonHolder31.Invoke(labelRow, StaticHolder.ev("yvzs{~sv~l"), SingletonHolder31.FirstInstance)}
+                                    arguments = New Object() {SingletonHolder31.Invoke(drRight(j), StaticHolder.ev("yvzs{q~rz"), SingletonHolder31.RowItem) & StaticHolder.ev("Gyq"), SingletonHolder31.Invoke(labelRow, StaticHolder.ev("yvzs{~sv~l"), SingletonHolder31.RowItem)}
                                     copyBack = New Boolean() {False, True}
                                     result = SingletonHolder84.Invoke(columnText, Nothing, StaticHolder.ev("mZOS^\Z"), arguments, Nothing, Nothing, copyBack, SingletonHolder84.Instance)
                                     If copyBack(1) Then
                                         SingletonHolder85.Invoke(labelRow, StaticHolder.ev("yvzs{~sv~l"), arguments(1), SingletonHolder85.Instance)
                                     End If
-                                    SingletonHolder28.Invoke(column, CStr(result), SingletonHolder28.FourthInstance)
+                                    SingletonHolder28.Invoke(column, CStr(result), SingletonHolder28.SetColumnName)
 
                                     column = SingletonHolder74.Invoke(SingletonHolder52.Invoke(resultTable, SingletonHolder52.Instance), k, SingletonHolder74.Instance)
-                                    columnText = SingletonHolder05.Invoke(SingletonHolder74.Invoke(SingletonHolder52.Invoke(resultTable, SingletonHolder52.Instance), k, SingletonHolder74.Instance), SingletonHolder05.FourthInstance)
+                                    columnText = SingletonHolder05.Invoke(SingletonHolder74.Invoke(SingletonHolder52.Invoke(resultTable, SingletonHolder52.Instance), k, SingletonHolder74.Instance), SingletonHolder05.ColumnName)
                                     labelRow = drRight(j)
-                                    arguments = New Object() {SingletonHolder31.Invoke(drRight(j), StaticHolder.ev("yvzs{q~rz"), SingletonHolder31.FirstInstance) & StaticHolder.ev("Gys"), SingletonHolder31.Invoke(labelRow, StaticHolder.ev("yvzs{~sv~l"), SingletonHolder31.FirstInstance)}
+                                    arguments = New Object() {SingletonHolder31.Invoke(drRight(j), StaticHolder.ev("yvzs{q~rz"), SingletonHolder31.RowItem) & StaticHolder.ev("Gys"), SingletonHolder31.Invoke(labelRow, StaticHolder.ev("yvzs{~sv~l"), SingletonHolder31.RowItem)}
                                     copyBack = New Boolean() {False, True}
                                     result = SingletonHolder84.Invoke(columnText, Nothing, StaticHolder.ev("mZOS^\Z"), arguments, Nothing, Nothing, copyBack, SingletonHolder84.Instance)
                                     If copyBack(1) Then
                                         SingletonHolder85.Invoke(labelRow, StaticHolder.ev("yvzs{~sv~l"), arguments(1), SingletonHolder85.Instance)
                                     End If
-                                    SingletonHolder28.Invoke(column, CStr(result), SingletonHolder28.FourthInstance)
+                                    SingletonHolder28.Invoke(column, CStr(result), SingletonHolder28.SetColumnName)
                                 Next
                             Next
 
-                            SingletonHolder20.Invoke(grid, SingletonHolder20.FourthInstance)
+                            SingletonHolder20.Invoke(grid, SingletonHolder20.DataBind)
                         End If
                     Else
-                        For k As Integer = 0 To SingletonHolder17.Invoke(SingletonHolder52.Invoke(resultTable, SingletonHolder52.Instance), SingletonHolder17.FirstInstance) - 1
-                            Dim columnName As String = SingletonHolder05.Invoke(SingletonHolder74.Invoke(SingletonHolder52.Invoke(resultTable, SingletonHolder52.Instance), k, SingletonHolder74.Instance), SingletonHolder05.FourthInstance)
+                        For k As Integer = 0 To SingletonHolder17.Invoke(SingletonHolder52.Invoke(resultTable, SingletonHolder52.Instance), SingletonHolder17.CollectionCount) - 1
+                            Dim columnName As String = SingletonHolder05.Invoke(SingletonHolder74.Invoke(SingletonHolder52.Invoke(resultTable, SingletonHolder52.Instance), k, SingletonHolder74.Instance), SingletonHolder05.ColumnName)
                             Dim nameParts As String() = SingletonHolder75.Invoke(columnName, New Char() {"x"c}, SingletonHolder75.Instance)
                             Dim controlId As String = nameParts(0)
                             Dim controlMode As String = nameParts(1)
                             Dim target As Object = form1.FindControl(controlId)
 
-                            If SingletonHolder17.Invoke(SingletonHolder76.Invoke(resultTable, SingletonHolder76.Instance), SingletonHolder17.ThirdInstance) > 0 Then
-                                Dim fieldValue As Object = SingletonHolder31.Invoke(SingletonHolder77.Invoke(SingletonHolder76.Invoke(resultTable, SingletonHolder76.Instance), 0, SingletonHolder77.Instance), columnName, SingletonHolder31.FirstInstance)
+                            If SingletonHolder17.Invoke(SingletonHolder76.Invoke(resultTable, SingletonHolder76.Instance), SingletonHolder17.RowCount) > 0 Then
+                                Dim fieldValue As Object = SingletonHolder31.Invoke(SingletonHolder77.Invoke(SingletonHolder76.Invoke(resultTable, SingletonHolder76.Instance), 0, SingletonHolder77.Instance), columnName, SingletonHolder31.RowItem)
 
                                 If target IsNot Nothing Then
                                     If controlMode = StaticHolder.ev("yq") Then
@@ -278,16 +278,16 @@ Partial Public Class ReportView
 
                                     ElseIf controlMode = StaticHolder.ev("~q") OrElse controlMode = StaticHolder.ev("~s") Then
                                         If SingletonHolder19.Invoke(AppData.Connection, SingletonHolder19.Instance) = ConnectionState.Closed Then
-                                            SingletonHolder20.Invoke(AppData.Connection, SingletonHolder20.FirstInstance)
+                                            SingletonHolder20.Invoke(AppData.Connection, SingletonHolder20.Open)
                                         End If
 
                                         Dim lookupSet As DataSet = SingletonHolder73.Invoke(SingletonHolder73.Instance)
                                         AppData.ConnectionText = CStr(StaticHolder.ev("") & fieldValue)
-                                        SingletonHolder25.Invoke(adapter, SingletonHolder24.Invoke(AppData.ConnectionText, AppData.Connection, SingletonHolder24.Instance), SingletonHolder25.FirstInstance)
+                                        SingletonHolder25.Invoke(adapter, SingletonHolder24.Invoke(AppData.ConnectionText, AppData.Connection, SingletonHolder24.Instance), SingletonHolder25.Instance)
                                         SingletonHolder26.Invoke(adapter, lookupSet, SingletonHolder26.Instance)
-                                        SingletonHolder20.Invoke(AppData.Connection, SingletonHolder20.ThirdInstance)
+                                        SingletonHolder20.Invoke(AppData.Connection, SingletonHolder20.Close)
 
-                                        If SingletonHolder17.Invoke(SingletonHolder16.Invoke(lookupSet, SingletonHolder16.Instance), SingletonHolder17.FirstInstance) > 0 AndAlso SingletonHolder17.Invoke(SingletonHolder76.Invoke(SingletonHolder27.Invoke(SingletonHolder16.Invoke(lookupSet, SingletonHolder16.Instance), 0, SingletonHolder27.Instance), SingletonHolder76.Instance), SingletonHolder17.ThirdInstance) > 0 Then
+                                        If SingletonHolder17.Invoke(SingletonHolder16.Invoke(lookupSet, SingletonHolder16.Instance), SingletonHolder17.CollectionCount) > 0 AndAlso SingletonHolder17.Invoke(SingletonHolder76.Invoke(SingletonHolder27.Invoke(SingletonHolder16.Invoke(lookupSet, SingletonHolder16.Instance), 0, SingletonHolder27.Instance), SingletonHolder76.Instance), SingletonHolder17.RowCount) > 0 Then
                                             SingletonHolder47.Invoke(target, Nothing, StaticHolder.ev("kZGK"), New Object() {SingletonHolder79.Invoke(SingletonHolder77.Invoke(SingletonHolder76.Invoke(SingletonHolder27.Invoke(SingletonHolder16.Invoke(lookupSet, SingletonHolder16.Instance), 0, SingletonHolder27.Instance), SingletonHolder76.Instance), 0, SingletonHolder77.Instance), 1, SingletonHolder79.Instance)}, Nothing, Nothing, SingletonHolder47.Instance)
                                         End If
 
@@ -300,14 +300,14 @@ Partial Public Class ReportView
 
                                     ElseIf controlMode = StaticHolder.ev("|q") OrElse controlMode = StaticHolder.ev("|s") Then
                                         Dim controlIndex As Integer = SingletonHolder80.Invoke(SingletonHolder38.Invoke(ResultPanel, SingletonHolder38.Instance).Controls, CType(target, Control), SingletonHolder80.Instance)
-                                        SingletonHolder39.Invoke(SingletonHolder38.Invoke(ResultPanel, SingletonHolder38.Instance).Controls, CType(target, Control), SingletonHolder39.SecondInstance)
+                                        SingletonHolder39.Invoke(SingletonHolder38.Invoke(ResultPanel, SingletonHolder38.Instance).Controls, CType(target, Control), SingletonHolder39.Instance)
 
                                         Dim listControl As DropDownList = SingletonHolder48.Invoke(SingletonHolder48.Instance)
                                         listControl.ID = controlId
 
-                                        For r As Integer = 0 To SingletonHolder17.Invoke(SingletonHolder76.Invoke(resultTable, SingletonHolder76.Instance), SingletonHolder17.ThirdInstance) - 1
+                                        For r As Integer = 0 To SingletonHolder17.Invoke(SingletonHolder76.Invoke(resultTable, SingletonHolder76.Instance), SingletonHolder17.RowCount) - 1
                                             Dim item As ListItem = SingletonHolder81.Invoke(SingletonHolder81.Instance)
-                                            SingletonHolder28.Invoke(item, CStr(SingletonHolder31.Invoke(SingletonHolder77.Invoke(SingletonHolder76.Invoke(resultTable, SingletonHolder76.Instance), r, SingletonHolder77.Instance), columnName, SingletonHolder31.FirstInstance)), SingletonHolder28.NinthInstance)
+                                            SingletonHolder28.Invoke(item, CStr(SingletonHolder31.Invoke(SingletonHolder77.Invoke(SingletonHolder76.Invoke(resultTable, SingletonHolder76.Instance), r, SingletonHolder77.Instance), columnName, SingletonHolder31.RowItem)), SingletonHolder28.SetItemText)
                                             SingletonHolder82.Invoke(SingletonHolder49.Invoke(listControl, SingletonHolder49.Instance), item, SingletonHolder82.Instance)
                                         Next
 
@@ -321,7 +321,7 @@ Partial Public Class ReportView
             Next
 
         Catch ex As Exception
-            Dim message As String = CStr(AppData.ek(SingletonHolder05.Invoke(ex, SingletonHolder05.SecondInstance)))
+            Dim message As String = CStr(AppData.ek(SingletonHolder05.Invoke(ex, SingletonHolder05.Message)))
             SingletonHolder15.Invoke(ResultPanel, Me.GetType(), StaticHolder.ev("RFL\MVOK" & ChrW(14)), StaticHolder.ev("t}zMMPMrLX" & ChrW(23) & ChrW(24)) & message & StaticHolder.ev(""), True, SingletonHolder15.Instance)
         End Try
 
@@ -334,10 +334,10 @@ Partial Public Class ReportView
         drRight = SingletonHolder33.Invoke(SingletonHolder29.Invoke(SingletonHolder16.Invoke(AppData.CachedData, SingletonHolder16.Instance), StaticHolder.ev("lfl`ivzh`k~}szyvzs{"), SingletonHolder29.Instance), StaticHolder.ev("") & sDatumName & StaticHolder.ev(ChrW(24)), SingletonHolder33.Instance)
 
         For i As Integer = 0 To drRight.Count - 1
-            Dim fieldName As Object = SingletonHolder31.Invoke(drRight(i), StaticHolder.ev("yvzs{q~rz"), SingletonHolder31.FirstInstance)
-            Dim tableName As Object = SingletonHolder31.Invoke(drRight(i), StaticHolder.ev(""), SingletonHolder31.FirstInstance)
-            Dim flagValue As Object = SingletonHolder31.Invoke(drRight(i), StaticHolder.ev("k~}szkfoz"), SingletonHolder31.FirstInstance)
-            Dim typeCode As Object = SingletonHolder31.Invoke(drRight(i), StaticHolder.ev("{~k~kfozv{"), SingletonHolder31.FirstInstance)
+            Dim fieldName As Object = SingletonHolder31.Invoke(drRight(i), StaticHolder.ev("yvzs{q~rz"), SingletonHolder31.RowItem)
+            Dim tableName As Object = SingletonHolder31.Invoke(drRight(i), StaticHolder.ev(""), SingletonHolder31.RowItem)
+            Dim flagValue As Object = SingletonHolder31.Invoke(drRight(i), StaticHolder.ev("k~}szkfoz"), SingletonHolder31.RowItem)
+            Dim typeCode As Object = SingletonHolder31.Invoke(drRight(i), StaticHolder.ev("{~k~kfozv{"), SingletonHolder31.RowItem)
 
             result = CStr(SingletonHolder84.Invoke(result, Nothing, StaticHolder.ev("mZOS^\Z"), New Object() {StaticHolder.ev("") & fieldName & StaticHolder.ev("bG"), fieldName & StaticHolder.ev("G")}, Nothing, Nothing, Nothing, SingletonHolder84.Instance))
             result = CStr(SingletonHolder84.Invoke(result, Nothing, StaticHolder.ev("mZOS^\Z"), New Object() {StaticHolder.ev("") & tableName & StaticHolder.ev("b" & ChrW(17) & "d") & fieldName & StaticHolder.ev("bG"), fieldName & StaticHolder.ev("G")}, Nothing, Nothing, Nothing, SingletonHolder84.Instance))
@@ -376,9 +376,9 @@ Partial Public Class ReportView
 
     Protected Sub OnGridPageIndexChanging(ByVal sender As Object, ByVal e As C1GridViewPageEventArgs)
         Dim grid As C1GridView = CType(sender, C1GridView)
-        SingletonHolder45.Invoke(grid, SingletonHolder17.Invoke(e, SingletonHolder17.FourthInstance), SingletonHolder45.FourthInstance)
-        SingletonHolder59.Invoke(grid, SingletonHolder31.Invoke(Me.ViewState, StaticHolder.ev("{zk~vsl"), SingletonHolder31.SecondInstance), SingletonHolder59.Instance)
-        SingletonHolder20.Invoke(grid, SingletonHolder20.FourthInstance)
+        SingletonHolder45.Invoke(grid, SingletonHolder17.Invoke(e, SingletonHolder17.NewPageIndex), SingletonHolder45.SetPageIndex)
+        SingletonHolder59.Invoke(grid, SingletonHolder31.Invoke(Me.ViewState, StaticHolder.ev("{zk~vsl"), SingletonHolder31.ViewStateItem), SingletonHolder59.Instance)
+        SingletonHolder20.Invoke(grid, SingletonHolder20.DataBind)
     End Sub
 
     Private Sub DynamicControl_Changed(ByVal sender As Object, ByVal e As System.EventArgs)

@@ -18,9 +18,9 @@ Friend Class SingletonHolder04
 End Class
 
 Friend Class SingletonHolder05
-    Public Shared FirstInstance As Func(Of ConnectionStringSettings, String) = Function(s) s.ConnectionString
-    Public Shared SecondInstance As Func(Of Exception, String) = Function(ex) ex.Message
-    Public Shared FourthInstance As Func(Of DataColumn, String) = Function(column) column.ColumnName
+    Public Shared ConnectionString As Func(Of ConnectionStringSettings, String) = Function(s) s.ConnectionString
+    Public Shared Message As Func(Of Exception, String) = Function(ex) ex.Message
+    Public Shared ColumnName As Func(Of DataColumn, String) = Function(column) column.ColumnName
 
     Public Shared Function Invoke(Of T)(ByVal x As T, ByVal instance As Func(Of T, String)) As String
         Return instance(x)
@@ -44,7 +44,7 @@ Friend Class SingletonHolder07
 End Class
 
 Friend Class SingletonHolder08
-    Public Shared FirstInstance As Func(Of NameValueCollection, String, String) = Function(c, key) c(key)
+    Public Shared Instance As Func(Of NameValueCollection, String, String) = Function(c, key) c(key)
 
     Public Shared Function Invoke(ByVal c As NameValueCollection, ByVal key As String, ByVal instance As Func(Of NameValueCollection, String, String)) As String
         Return instance(c, key)
@@ -84,9 +84,9 @@ Friend Class SingletonHolder16
 End Class
 
 Friend Class SingletonHolder17
-    Public Shared FirstInstance As Func(Of InternalDataCollectionBase, Integer) = Function(c) c.Count
-    Public Shared ThirdInstance As Func(Of DataRowCollection, Integer) = Function(rows) rows.Count
-    Public Shared FourthInstance As Func(Of C1GridViewPageEventArgs, Integer) = Function(e) e.NewPageIndex
+    Public Shared CollectionCount As Func(Of InternalDataCollectionBase, Integer) = Function(c) c.Count
+    Public Shared RowCount As Func(Of DataRowCollection, Integer) = Function(rows) rows.Count
+    Public Shared NewPageIndex As Func(Of C1GridViewPageEventArgs, Integer) = Function(e) e.NewPageIndex
 
     Public Shared Function Invoke(Of T)(ByVal x As T, ByVal instance As Func(Of T, Integer)) As Integer
         Return instance(x)
@@ -102,9 +102,9 @@ Friend Class SingletonHolder19
 End Class
 
 Friend Class SingletonHolder20
-    Public Shared FirstInstance As Action(Of SqlConnection) = Sub(conn) conn.Open()
-    Public Shared ThirdInstance As Action(Of SqlConnection) = Sub(conn) conn.Close()
-    Public Shared FourthInstance As Action(Of C1GridView) = Sub(grid) grid.DataBind()
+    Public Shared Open As Action(Of SqlConnection) = Sub(conn) conn.Open()
+    Public Shared Close As Action(Of SqlConnection) = Sub(conn) conn.Close()
+    Public Shared DataBind As Action(Of C1GridView) = Sub(grid) grid.DataBind()
 
     Public Shared Sub Invoke(Of T)(ByVal x As T, ByVal instance As Action(Of T))
         instance(x)
@@ -128,7 +128,7 @@ Friend Class SingletonHolder24
 End Class
 
 Friend Class SingletonHolder25
-    Public Shared FirstInstance As Action(Of SqlDataAdapter, SqlCommand) = Sub(a, cmd) a.SelectCommand = cmd
+    Public Shared Instance As Action(Of SqlDataAdapter, SqlCommand) = Sub(a, cmd) a.SelectCommand = cmd
 
     Public Shared Sub Invoke(ByVal a As SqlDataAdapter, ByVal cmd As SqlCommand, ByVal instance As Action(Of SqlDataAdapter, SqlCommand))
         instance(a, cmd)
@@ -152,9 +152,9 @@ Friend Class SingletonHolder27
 End Class
 
 Friend Class SingletonHolder28
-    Public Shared FourthInstance As Action(Of DataColumn, String) = Sub(column, s) column.ColumnName = s
-    Public Shared EighthInstance As Action(Of TextBox, String) = Sub(box, s) box.Text = s
-    Public Shared NinthInstance As Action(Of ListItem, String) = Sub(item, s) item.Text = s
+    Public Shared SetColumnName As Action(Of DataColumn, String) = Sub(column, s) column.ColumnName = s
+    Public Shared SetText As Action(Of TextBox, String) = Sub(box, s) box.Text = s
+    Public Shared SetItemText As Action(Of ListItem, String) = Sub(item, s) item.Text = s
 
     Public Shared Sub Invoke(Of T)(ByVal x As T, ByVal s As String, ByVal instance As Action(Of T, String))
         instance(x, s)
@@ -170,8 +170,8 @@ Friend Class SingletonHolder29
 End Class
 
 Friend Class SingletonHolder31
-    Public Shared FirstInstance As Func(Of DataRow, String, Object) = Function(row, key) row(key)
-    Public Shared SecondInstance As Func(Of StateBag, String, Object) = Function(state, key) state(key)
+    Public Shared RowItem As Func(Of DataRow, String, Object) = Function(row, key) row(key)
+    Public Shared ViewStateItem As Func(Of StateBag, String, Object) = Function(state, key) state(key)
 
     Public Shared Function Invoke(Of T)(ByVal x As T, ByVal key As String, ByVal instance As Func(Of T, String, Object)) As Object
         Return instance(x, key)
@@ -195,7 +195,7 @@ Friend Class SingletonHolder38
 End Class
 
 Friend Class SingletonHolder39
-    Public Shared SecondInstance As Action(Of ControlCollection, Control) = Sub(controls, c) controls.Remove(c)
+    Public Shared Instance As Action(Of ControlCollection, Control) = Sub(controls, c) controls.Remove(c)
 
     Public Shared Sub Invoke(ByVal controls As ControlCollection, ByVal c As Control, ByVal instance As Action(Of ControlCollection, Control))
         instance(controls, c)
@@ -211,8 +211,8 @@ Friend Class SingletonHolder40
 End Class
 
 Friend Class SingletonHolder45
-    Public Shared ThirdInstance As Action(Of DropDownList, Integer) = Sub(list, n) list.SelectedIndex = n
-    Public Shared FourthInstance As Action(Of C1GridView, Integer) = Sub(grid, n) grid.PageIndex = n
+    Public Shared SetSelectedIndex As Action(Of DropDownList, Integer) = Sub(list, n) list.SelectedIndex = n
+    Public Shared SetPageIndex As Action(Of C1GridView, Integer) = Sub(grid, n) grid.PageIndex = n
 
     Public Shared Sub Invoke(Of T)(ByVal x As T, ByVal n As Integer, ByVal instance As Action(Of T, Integer))
         instance(x, n)
