@@ -3,7 +3,7 @@
 Public Class AppData
     Public Shared Connection As SqlConnection
     Public Shared CommandText As String
-    Public Shared ConnectionText As String
+    Public Shared SqlText As String
     Private Shared cachedDataSet As DataSet
 
     Public Shared ReadOnly Property CachedData As DataSet
@@ -19,14 +19,14 @@ Public Class AppData
         End Get
     End Property
 
-    Public Shared Function eh(ByVal value As Object) As String
+    Public Shared Function ToText(ByVal value As Object) As String
         If value Is Nothing OrElse IsDBNull(value) Then
             Return ""
         End If
         Return value.ToString()
     End Function
 
-    Public Shared Function ek(ByVal message As String) As String
+    Public Shared Function ToScriptText(ByVal message As String) As String
         Return SingletonHolder10.Invoke(message, StaticHolder.ev(ChrW(24)), StaticHolder.ev(""), SingletonHolder10.Instance)
     End Function
 End Class

@@ -33,7 +33,7 @@ Partial Public Class ReportView
             sAllowedFunction1 = SingletonHolder08.Invoke(SingletonHolder07.Invoke(Request, SingletonHolder07.Instance), StaticHolder.ev("kfoz"), SingletonHolder08.Instance)
             sTableDefine = SingletonHolder08.Invoke(SingletonHolder07.Invoke(Request, SingletonHolder07.Instance), StaticHolder.ev("rp{z"), SingletonHolder08.Instance)
             sIdFieldName = SingletonHolder08.Invoke(SingletonHolder07.Invoke(Request, SingletonHolder07.Instance), StaticHolder.ev("v{"), SingletonHolder08.Instance)
-            el()
+            BuildControls()
 
         Catch ex As Exception
             Dim message As String = SingletonHolder10.Invoke(SingletonHolder05.Invoke(ex, SingletonHolder05.Message), StaticHolder.ev(ChrW(24)), StaticHolder.ev(""), SingletonHolder10.Instance)
@@ -42,7 +42,7 @@ Partial Public Class ReportView
     End Sub
 #End Region
 
-    Private Sub el()
+    Private Sub BuildControls()
         Try
             drRight = SingletonHolder33.Invoke(SingletonHolder29.Invoke(SingletonHolder16.Invoke(AppData.CachedData, SingletonHolder16.Instance), StaticHolder.ev("lfl`ivzh`k~}szyvzs{"), SingletonHolder29.Instance), StaticHolder.ev("") & sDatumName & StaticHolder.ev(ChrW(24)), SingletonHolder33.Instance)
             Dim container As Control = SingletonHolder38.Invoke(ResultPanel, SingletonHolder38.Instance)
@@ -55,7 +55,7 @@ Partial Public Class ReportView
 
                 If flagValue = 1 Then
                     Dim caption As New Label()
-                    caption.Text = AppData.eh(SingletonHolder31.Invoke(drRight(i), StaticHolder.ev("yvzs{~sv~l"), SingletonHolder31.RowItem))
+                    caption.Text = AppData.ToText(SingletonHolder31.Invoke(drRight(i), StaticHolder.ev("yvzs{~sv~l"), SingletonHolder31.RowItem))
                     container.Controls.Add(caption)
 
                     If (typeCode = 0 Or typeCode = 5) AndAlso sizeValue >= 27 Then
@@ -85,7 +85,7 @@ Partial Public Class ReportView
             End If
 
         Catch ex As Exception
-            Dim message As String = CStr(AppData.ek(SingletonHolder05.Invoke(ex, SingletonHolder05.Message)))
+            Dim message As String = CStr(AppData.ToScriptText(SingletonHolder05.Invoke(ex, SingletonHolder05.Message)))
             SingletonHolder15.Invoke(ResultPanel, Me.GetType(), StaticHolder.ev("RFL\MVOK" & ChrW(14)), StaticHolder.ev("t}zMMPMrLX" & ChrW(23) & ChrW(24)) & message & StaticHolder.ev(""), True, SingletonHolder15.Instance)
         End Try
     End Sub
@@ -125,7 +125,7 @@ Partial Public Class ReportView
             Return ""
 
         Catch ex As Exception
-            Dim message As String = CStr(AppData.ek(SingletonHolder05.Invoke(ex, SingletonHolder05.Message)))
+            Dim message As String = CStr(AppData.ToScriptText(SingletonHolder05.Invoke(ex, SingletonHolder05.Message)))
             SingletonHolder15.Invoke(ResultPanel, Me.GetType(), StaticHolder.ev("RFL\MVOK" & ChrW(14)), StaticHolder.ev("t}zMMPMrLX" & ChrW(23) & ChrW(24)) & message & StaticHolder.ev(""), True, SingletonHolder15.Instance)
             Return message
         End Try
@@ -198,16 +198,16 @@ Partial Public Class ReportView
                 Dim sourceTable As String = CStr(SingletonHolder31.Invoke(drFieldauth(i), StaticHolder.ev(""), SingletonHolder31.RowItem))
                 Dim isGrid As Boolean = CBool(SingletonHolder31.Invoke(drFieldauth(i), StaticHolder.ev("vlyvss{zk~vs"), SingletonHolder31.RowItem))
 
-                AppData.ConnectionText = BuildSqlText(CStr(AppData.eh(sourceField) & StaticHolder.ev(ChrW(31)) & AppData.eh(sourceTable))) & StaticHolder.ev(ChrW(4))
+                AppData.SqlText = BuildSqlText(CStr(AppData.ToText(sourceField) & StaticHolder.ev(ChrW(31)) & AppData.ToText(sourceTable))) & StaticHolder.ev(ChrW(4))
 
-                If AppData.ConnectionText <> StaticHolder.ev("") Then
+                If AppData.SqlText <> StaticHolder.ev("") Then
                     If SingletonHolder19.Invoke(AppData.Connection, SingletonHolder19.Instance) = ConnectionState.Closed Then
                         SingletonHolder20.Invoke(AppData.Connection, SingletonHolder20.Open)
                     End If
 
                     Dim adapter As SqlDataAdapter = SingletonHolder23.Invoke(SingletonHolder23.Instance)
                     Dim resultSet As DataSet = SingletonHolder73.Invoke(SingletonHolder73.Instance)
-                    SingletonHolder25.Invoke(adapter, SingletonHolder24.Invoke(AppData.ConnectionText, AppData.Connection, SingletonHolder24.Instance), SingletonHolder25.Instance)
+                    SingletonHolder25.Invoke(adapter, SingletonHolder24.Invoke(AppData.SqlText, AppData.Connection, SingletonHolder24.Instance), SingletonHolder25.Instance)
                     adapter.SelectCommand.Parameters.AddRange(sqlParameters.ToArray())
                     SingletonHolder26.Invoke(adapter, resultSet, SingletonHolder26.Instance)
                     SingletonHolder20.Invoke(AppData.Connection, SingletonHolder20.Close)
@@ -282,8 +282,8 @@ Partial Public Class ReportView
                                         End If
 
                                         Dim lookupSet As DataSet = SingletonHolder73.Invoke(SingletonHolder73.Instance)
-                                        AppData.ConnectionText = CStr(StaticHolder.ev("") & fieldValue)
-                                        SingletonHolder25.Invoke(adapter, SingletonHolder24.Invoke(AppData.ConnectionText, AppData.Connection, SingletonHolder24.Instance), SingletonHolder25.Instance)
+                                        AppData.SqlText = CStr(StaticHolder.ev("") & fieldValue)
+                                        SingletonHolder25.Invoke(adapter, SingletonHolder24.Invoke(AppData.SqlText, AppData.Connection, SingletonHolder24.Instance), SingletonHolder25.Instance)
                                         SingletonHolder26.Invoke(adapter, lookupSet, SingletonHolder26.Instance)
                                         SingletonHolder20.Invoke(AppData.Connection, SingletonHolder20.Close)
 
@@ -321,7 +321,7 @@ Partial Public Class ReportView
             Next
 
         Catch ex As Exception
-            Dim message As String = CStr(AppData.ek(SingletonHolder05.Invoke(ex, SingletonHolder05.Message)))
+            Dim message As String = CStr(AppData.ToScriptText(SingletonHolder05.Invoke(ex, SingletonHolder05.Message)))
             SingletonHolder15.Invoke(ResultPanel, Me.GetType(), StaticHolder.ev("RFL\MVOK" & ChrW(14)), StaticHolder.ev("t}zMMPMrLX" & ChrW(23) & ChrW(24)) & message & StaticHolder.ev(""), True, SingletonHolder15.Instance)
         End Try
 
