@@ -85,7 +85,7 @@ Partial Public Class ReportView
             End If
 
         Catch ex As Exception
-            Dim message As String = CStr(AppData.ToScriptText(SingletonHolder05.Invoke(ex, SingletonHolder05.Message)))
+            Dim message As String = AppData.ToScriptText(SingletonHolder05.Invoke(ex, SingletonHolder05.Message))
             SingletonHolder15.Invoke(ResultPanel, Me.GetType(), StaticHolder.ev("RFL\MVOK" & ChrW(14)), StaticHolder.ev("t}zMMPMrLX" & ChrW(23) & ChrW(24)) & message & StaticHolder.ev(""), True, SingletonHolder15.Instance)
         End Try
     End Sub
@@ -125,7 +125,7 @@ Partial Public Class ReportView
             Return ""
 
         Catch ex As Exception
-            Dim message As String = CStr(AppData.ToScriptText(SingletonHolder05.Invoke(ex, SingletonHolder05.Message)))
+            Dim message As String = AppData.ToScriptText(SingletonHolder05.Invoke(ex, SingletonHolder05.Message))
             SingletonHolder15.Invoke(ResultPanel, Me.GetType(), StaticHolder.ev("RFL\MVOK" & ChrW(14)), StaticHolder.ev("t}zMMPMrLX" & ChrW(23) & ChrW(24)) & message & StaticHolder.ev(""), True, SingletonHolder15.Instance)
             Return message
         End Try
@@ -146,14 +146,12 @@ Partial Public Class ReportView
                 If flagValue = 1 Then
                     If typeCode = 0 Or typeCode = 5 Then
                         If sizeValue < 27 Then
-                            Dim editBox As TextBox = SingletonHolder40.Invoke(SingletonHolder40.Instance)
-                            editBox = CType(Me.FindControl(controlName), TextBox)
+                            Dim editBox As TextBox = CType(Me.FindControl(controlName), TextBox)
                             If editBox IsNot Nothing AndAlso Not isReadOnly Then
                                 SingletonHolder28.Invoke(editBox, StaticHolder.ev(""), SingletonHolder28.SetText)
                             End If
                         Else
-                            Dim listControl As DropDownList = SingletonHolder48.Invoke(SingletonHolder48.Instance)
-                            listControl = CType(Me.FindControl(controlName), DropDownList)
+                            Dim listControl As DropDownList = CType(Me.FindControl(controlName), DropDownList)
                             If listControl IsNot Nothing Then
                                 If Not isReadOnly Then
                                     SingletonHolder45.Invoke(listControl, 0, SingletonHolder45.SetSelectedIndex)
@@ -161,16 +159,14 @@ Partial Public Class ReportView
                             End If
                         End If
                     ElseIf typeCode = 1 Or typeCode = 2 Then
-                        Dim editBox As TextBox = SingletonHolder40.Invoke(SingletonHolder40.Instance)
-                        editBox = CType(Me.FindControl(controlName), TextBox)
+                        Dim editBox As TextBox = CType(Me.FindControl(controlName), TextBox)
                         If editBox IsNot Nothing Then
                             If Not isReadOnly Then
                                 SingletonHolder28.Invoke(editBox, StaticHolder.ev(""), SingletonHolder28.SetText)
                             End If
                         End If
                     ElseIf typeCode = 3 Then
-                        Dim editBox As TextBox = SingletonHolder40.Invoke(SingletonHolder40.Instance)
-                        editBox = CType(Me.FindControl(controlName), TextBox)
+                        Dim editBox As TextBox = CType(Me.FindControl(controlName), TextBox)
                         If editBox IsNot Nothing AndAlso Not isReadOnly Then
                             SingletonHolder28.Invoke(editBox, StaticHolder.ev(""), SingletonHolder28.SetText)
                         End If
@@ -198,7 +194,7 @@ Partial Public Class ReportView
                 Dim sourceTable As String = CStr(SingletonHolder31.Invoke(drFieldauth(i), StaticHolder.ev(""), SingletonHolder31.RowItem))
                 Dim isGrid As Boolean = CBool(SingletonHolder31.Invoke(drFieldauth(i), StaticHolder.ev("vlyvss{zk~vs"), SingletonHolder31.RowItem))
 
-                AppData.SqlText = BuildSqlText(CStr(AppData.ToText(sourceField) & StaticHolder.ev(ChrW(31)) & AppData.ToText(sourceTable))) & StaticHolder.ev(ChrW(4))
+                AppData.SqlText = BuildSqlText(AppData.ToText(sourceField) & StaticHolder.ev(ChrW(31)) & AppData.ToText(sourceTable)) & StaticHolder.ev(ChrW(4))
 
                 If AppData.SqlText <> StaticHolder.ev("") Then
                     If SingletonHolder19.Invoke(AppData.Connection, SingletonHolder19.Instance) = ConnectionState.Closed Then
@@ -321,7 +317,7 @@ Partial Public Class ReportView
             Next
 
         Catch ex As Exception
-            Dim message As String = CStr(AppData.ToScriptText(SingletonHolder05.Invoke(ex, SingletonHolder05.Message)))
+            Dim message As String = AppData.ToScriptText(SingletonHolder05.Invoke(ex, SingletonHolder05.Message))
             SingletonHolder15.Invoke(ResultPanel, Me.GetType(), StaticHolder.ev("RFL\MVOK" & ChrW(14)), StaticHolder.ev("t}zMMPMrLX" & ChrW(23) & ChrW(24)) & message & StaticHolder.ev(""), True, SingletonHolder15.Instance)
         End Try
 
