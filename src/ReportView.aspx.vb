@@ -36,7 +36,7 @@ Partial Public Class ReportView
             BuildControls()
 
         Catch ex As Exception
-            Dim message As String = SingletonHolder10.Invoke(SingletonHolder05.Invoke(ex, SingletonHolder05.Message), StaticHolder.ev(ChrW(24)), StaticHolder.ev(""), SingletonHolder10.Instance)
+            Dim message As String = AppData.ToScriptText(SingletonHolder05.Invoke(ex, SingletonHolder05.Message))
             SingletonHolder12.Invoke(ClientScript, ClientScript.GetType(), StaticHolder.ev("RFL\MVOK" & ChrW(14)), StaticHolder.ev(ChrW(3) & "L\MVOK" & ChrW(1) & "t}zMMPMrLX" & ChrW(23) & ChrW(24)) & message & StaticHolder.ev(""), SingletonHolder12.Instance)
         End Try
     End Sub
@@ -175,7 +175,7 @@ Partial Public Class ReportView
             Next
 
         Catch ex As Exception
-            Dim message As String = SingletonHolder10.Invoke(SingletonHolder05.Invoke(ex, SingletonHolder05.Message), StaticHolder.ev(ChrW(24)), StaticHolder.ev(""), SingletonHolder10.Instance)
+            Dim message As String = AppData.ToScriptText(SingletonHolder05.Invoke(ex, SingletonHolder05.Message))
             SingletonHolder15.Invoke(ResultPanel, Me.GetType(), StaticHolder.ev("RFL\MVOK" & ChrW(14)), StaticHolder.ev("t}zMMPMrLX" & ChrW(23) & ChrW(24)) & message & StaticHolder.ev(""), True, SingletonHolder15.Instance)
         End Try
 
